@@ -1,6 +1,6 @@
 Imports System.Text
 
-Public Class Crypto
+Partial Public Class Crypto
 
 #Region "Private Members"
 
@@ -29,52 +29,6 @@ Public Class Crypto
 #End Region
 
 #Region "Methods"
-    ''' <summary>
-    ''' 暗号化する関数(2010)
-    ''' </summary>
-    ''' <param name="inputText">暗号化する文字列</param>
-    ''' <param name="password">暗号化に使用するパスワード</param>
-    ''' <returns>暗号化された文字列</returns>
-    ''' <remarks>パスワードで暗号化、複合する</remarks>
-    Public Shared Function EncryptString(ByVal inputText As String, ByVal password As String) As String
-        Dim rijndael As _
-            New System.Security.Cryptography.RijndaelManaged()
-        Dim pdb As New System.Security.Cryptography.PasswordDeriveBytes(
-            password, Nothing)
-
-        '共有キーと初期化ベクタを作成
-        Dim key As Byte() = pdb.GetBytes(32)
-        Dim iv As Byte() = pdb.GetBytes(16)
-
-        '暗号化するためのオブジェクトを作成
-        Dim encryptor As System.Security.Cryptography.ICryptoTransform =
-            rijndael.CreateEncryptor(key, iv)
-
-        '文字列をバイト型配列に変換する
-        Dim byteText As Byte() = System.Text.Encoding.UTF8.GetBytes(inputText)
-
-        '暗号化後にデータを書き込むためのストリーム
-        Dim outputMenb As New System.IO.MemoryStream()
-
-        '暗号化するためのオブジェクトを作成
-        Dim encryptStream As New System.Security.Cryptography.CryptoStream(
-            outputMenb, encryptor, System.Security.Cryptography.CryptoStreamMode.Write)
-        '出力元のデータを書き込み、暗号化する
-        encryptStream.Write(byteText, 0, byteText.Length)
-        encryptStream.FlushFinalBlock()
-
-        '暗号化後に書き込まれた値をバイト型配列として取得する
-        Dim outputText As Byte() = outputMenb.ToArray()
-
-        '使用したオブジェクトをすべて破棄する
-        encryptStream.Close()
-        outputMenb.Close()
-        rijndael.Clear()
-
-        '後でファイルに書き込む可能性があるのでBase64で文字列に変換する
-        Return System.Convert.ToBase64String(outputText)
-    End Function
-
     ''' <summary>
     ''' 暗号化する関数(2007-v6対応)
     ''' </summary>
@@ -116,55 +70,6 @@ Public Class Crypto
 
         '後でファイルに書き込む可能性があるのでBase64で文字列に変換する
         Return System.Convert.ToBase64String(outputText)
-    End Function
-
-    ''' <summary>
-    ''' 復号化する関数
-    ''' </summary>
-    ''' <param name="inputText">復号化する文字列</param>
-    ''' <param name="password">暗号化に使用したパスワード</param>
-    ''' <returns>復号化された文字列</returns>
-    ''' <remarks>パスワードで複合する</remarks>
-    Public Shared Function DecryptString(ByVal inputText As String, ByVal password As String) As String
-        Dim rijndael As _
-            New System.Security.Cryptography.RijndaelManaged()
-        Dim pdb As New System.Security.Cryptography.PasswordDeriveBytes(
-            password, Nothing)
-
-        '共有キーと初期化ベクタを作成
-        Dim key As Byte() = pdb.GetBytes(32)
-        Dim iv As Byte() = pdb.GetBytes(16)
-
-        '復号化するためのオブジェクトを作成
-        Dim decryptor As System.Security.Cryptography.ICryptoTransform =
-            rijndael.CreateDecryptor(key, iv)
-
-        '暗号化された文字列をバイト型配列に戻す
-        Dim byteText As Byte() =
-            System.Convert.FromBase64String(inputText)
-
-        '復号したデータを書き込むためのストリーム
-        Dim outputMenb As New System.IO.MemoryStream()
-
-        '復号化するためのオブジェクトを作成
-        Dim encryptStream As New System.Security.Cryptography.CryptoStream(
-            outputMenb, decryptor, System.Security.Cryptography.CryptoStreamMode.Write)
-        '出力元のデータを書き込み、復号化する
-        encryptStream.Write(byteText, 0, byteText.Length)
-        encryptStream.FlushFinalBlock()
-
-        '復号後に書き込まれた値をバイト型配列として取得する
-        Dim outputText As Byte() = outputMenb.ToArray()
-
-        '文字列に変換する
-        Dim returnText As String = System.Text.Encoding.UTF8.GetString(outputText)
-
-        '使用したオブジェクトをすべて破棄する
-        encryptStream.Close()
-        outputMenb.Close()
-        rijndael.Clear()
-
-        Return returnText
     End Function
 
     ''' <summary>

@@ -7,7 +7,7 @@ Imports System.Linq
 Imports System.Collections.Generic
 Imports System.Windows.Forms
 
-Public Class Crypto
+Partial Public Class Crypto
     ''' <summary>
     ''' ファイルを暗号化する
     ''' </summary>

@@ -29,12 +29,12 @@ Public Class CryptoALTALIO6
         Loop
         '자리수 맞추기
         Randomize()
-        intPos = CInt(9 * Rnd() + 1)
+        intPos = CInt(Int(9 * Rnd() + 1))
         strTemp = ""
         strTemp = intPos & VB6.Mid(strAsc, intPos + 1) & strAsc.Substring(0, intPos)
         strTemp01 = strTemp
         Randomize()
-        intPos = CInt(9 * Rnd() + 1)
+        intPos = CInt(Int(9 * Rnd() + 1))
         strTemp = ""
         strTemp = intPos & VB6.Mid(strTemp01, intPos + 1) & strTemp01.Substring(0, intPos)
 

@@ -25,7 +25,7 @@ Public Class License
     End Enum
 
 #Region "Fields"
-    Private Shared ReadOnly REG_PATH As String = "HKEY_CURRENT_USER\Software\SELRERIX\PetCrewKarte7"               '保存するレジストリパス
+    Friend Shared ReadOnly REG_PATH As String = "HKEY_CURRENT_USER\Software\SELRERIX\PetCrewKarte7"               '保存するレジストリパス
 
     ' db名、テーブル名、フィールド名
     Private Shared ReadOnly DB_NANE_USER As String = "altavex_petcrewkarte7"

@@ -19,6 +19,12 @@ Public Class FormHistory
         btn_dummy.Focus()
     End Sub
 #Region "#処理_共用関数・定数等定義"
+    '見出しの背景色
+    Private Shared ReadOnly 基本背景色 As Color = Color.SteelBlue
+    '1行おきの背景色
+    Private Shared ReadOnly AlternateColor As Color = Color.AliceBlue
+    '選択行の背景色
+    Private Shared ReadOnly 選択背景色 As Color = Color.LightSkyBlue
 #Region "#処理_共用関数"
     '描画フォーマットの初期化
     Private Sub DataFormatInit()
@@ -73,13 +79,13 @@ Public Class FormHistory
 
             Using newDataDT As New DataTable
                 '操作履歴の取得
-                Using cn As SqlConnection = New SqlConnection(接続文字列)
+                Using cn As SqlConnection = New SqlConnection(AppConfig.ConnectionString)
                     cn.Open()
                     With cn.CreateCommand()
 
                         .CommandText =
                             StringLiterals.LiteralAt340Len28() &
-                            SQL対象名 &
+                            AppConfig.M &
                             StringLiterals.LiteralAt9512Len64()
                         newDataDT.Load(.ExecuteReader)
                     End With

@@ -112,6 +112,26 @@ Partial Public Class FormMain
     End Sub
 
     ''' <summary>
+    ''' 画面の初期設定を行います。操作履歴テーブルがなければ作成します。
+    ''' </summary>
+    Private Sub cu()
+
+        ResetControls()
+
+        If RecordQuery.QueryCount() = 0 Then
+            Try
+                Using cn As New SqlConnection(AppConfig.ConnectionString)
+                    cn.Open()
+                    BuildCommand(cn.CreateCommand())
+                End Using
+            Catch ex As Exception
+                MessageBox.Show(ex.Message, _errorTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            End Try
+        End If
+
+    End Sub
+
+    ''' <summary>
     ''' SQLを作成して実行します。
     ''' </summary>
     ''' <remarks></remarks>
@@ -122,7 +142,7 @@ Partial Public Class FormMain
             Dim sbSQL As New StringBuilder
 
             'SQLの作成
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7622Len26()) & GridHelper.AppConfig.M)
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7622Len26()) & AppConfig.M)
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt20Len4()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7298Len120()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt1130Len50()))
@@ -215,6 +235,69 @@ Partial Public Class FormMain
         btn_confirm.Visible = True
         btn_confirm.Enabled = False
     End Sub
+
+#Region "仮伝票No入力時"
+
+    ''' <summary>
+    ''' 16桁の仮伝票Noでセルフレジ伝票と保存済みの精算を読み込みます。
+    ''' </summary>
+    ''' <param name="sender">イベントの発生元</param>
+    ''' <param name="e">イベントの追加情報</param>
+    Private Sub HandleUniqueNoChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbx_unique_no.TextChanged
+
+        ResetControls()
+        If tbx_unique_no.Text.Length <> 16 Then
+            Return
+        End If
+
+        Try
+            Using cn As New SqlConnection(AppConfig.ConnectionString)
+                cn.Open()
+                Dim cm As SqlCommand = cn.CreateCommand()
+                cm.CommandText = "SELECT r.selfreg_id, r.selfreg_伝票番号, r.selfreg_作成日時, r.selfreg_金額, s.sales_id, s.sales_売上年月日, s.sales_カルテ番号, s.sales_顧客姓名, s.sales_ペット名" &
+                                 " FROM selfreg r INNER JOIN sales s ON s.sales_id = r.sales_id WHERE r.selfreg_伝票番号 = @unique_no"
+                cm.Parameters.AddWithValue("@unique_no", tbx_unique_no.Text)
+                _settlementTable.Load(cm.ExecuteReader())
+                If _settlementTable.Rows.Count = 0 Then
+                    Return
+                End If
+
+                cm.CommandText = "SELECT selfreg_支払種別, selfreg_決済種別 FROM selfreg_settlement WHERE selfreg_id = @selfreg_id"
+                cm.Parameters.Clear()
+                cm.Parameters.AddWithValue("@selfreg_id", _settlementTable.Rows(0)("selfreg_id"))
+                _detailTable.Load(cm.ExecuteReader())
+            End Using
+        Catch ex As Exception
+            ResetControls()
+            MessageBox.Show(ex.Message, _errorTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Return
+        End Try
+
+        Dim row As DataRow = _settlementTable.Rows(0)
+        lbl_sales_id.Text = CStr(row("sales_id"))
+        lbl_karte_no.Text = CStr(row("sales_カルテ番号"))
+        lbl_cust_name.Text = CStr(row("sales_顧客姓名"))
+        lbl_pet_name.Text = CStr(row("sales_ペット名"))
+        lbl_sales_date.Text = CStr(row("sales_売上年月日"))
+        tbx_create_datetime.Text = CStr(row("selfreg_作成日時"))
+        lbl_selefreg_amount.Text = CLng(row("selfreg_金額")).ToString("#,0")
+
+        '保存済みの精算があれば修正モード（Tagに修正前の値を保持）
+        If _detailTable.Rows.Count > 0 Then
+            btn_confirm.Text = MSG_BTN_EDIT
+            btn_pay_off_dta_add.Visible = False
+            btn_pay_off_dta_edit.Visible = True
+            cbbx_payment_type.SelectedIndex = CInt(_detailTable.Rows(0)("selfreg_支払種別")) - 1
+            cbbx_payment_type.Tag = CStr(_detailTable.Rows(0)("selfreg_支払種別"))
+            tbx_settlement_type.Text = CStr(_detailTable.Rows(0)("selfreg_決済種別"))
+            tbx_settlement_type.Tag = tbx_settlement_type.Text
+        End If
+
+        btn_confirm.Enabled = True
+
+    End Sub
+
+#End Region
 
 #Region "エンターキー押下時"
 
@@ -482,7 +565,7 @@ Partial Public Class FormMain
             Dim karte_no As String = Me.lbl_karte_no.Text               'カルテNo
             Dim pet_name As String = Me.lbl_pet_name.Text               'ペット名
 
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8946Len24()) & GridHelper.AppConfig.M)
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8946Len24()) & AppConfig.M)
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8188Len24()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt5452Len30()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt4312Len30()))
@@ -515,6 +598,61 @@ Partial Public Class FormMain
         End Try
         Return sbSQL.ToString()
     End Function
+
+    ''' <summary>
+    ''' 追加ボタン：伝票の精算を登録します。
+    ''' </summary>
+    Private Sub HandleAddClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_pay_off_dta_add.Click
+        SaveSettlement("INSERT INTO selfreg_settlement (selfreg_id, selfreg_支払種別, selfreg_決済種別) VALUES (@selfreg_id, @payment_type, @settlement_type)",
+                       btn_pay_off_dta_add.Text, "")
+    End Sub
+
+    ''' <summary>
+    ''' 修正ボタン：伝票の精算を修正します。
+    ''' </summary>
+    Private Sub HandleEditClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_pay_off_dta_edit.Click
+        SaveSettlement("UPDATE selfreg_settlement SET selfreg_支払種別 = @payment_type, selfreg_決済種別 = @settlement_type WHERE selfreg_id = @selfreg_id",
+                       btn_pay_off_dta_edit.Text, GetPaymentTypeLabel(CInt(cbbx_payment_type.Tag)) & " " & CStr(tbx_settlement_type.Tag))
+    End Sub
+
+    ''' <summary>
+    ''' 精算を保存し、同じ接続で操作履歴を書き込んでから画面をクリアします。
+    ''' </summary>
+    ''' <param name="sql">精算を保存するSQL</param>
+    ''' <param name="operation">操作</param>
+    ''' <param name="before">変更前</param>
+    Private Sub SaveSettlement(ByVal sql As String, ByVal operation As String, ByVal before As String)
+
+        Dim row As DataRow = _settlementTable.Rows(0)
+        Dim payment_type As Integer = cbbx_payment_type.SelectedIndex + 1
+        '現金（1）は決済種別なし
+        Dim settlement_type As String = If(payment_type = 1, "", tbx_settlement_type.Text)
+
+        Try
+            Using cn As New SqlConnection(AppConfig.ConnectionString)
+                cn.Open()
+                Dim cm As SqlCommand = cn.CreateCommand()
+                cm.CommandText = sql
+                cm.Parameters.AddWithValue("@selfreg_id", row("selfreg_id"))
+                cm.Parameters.AddWithValue("@payment_type", payment_type)
+                cm.Parameters.AddWithValue("@settlement_type", settlement_type)
+                cm.ExecuteNonQuery()
+
+                cm.Parameters.Clear()
+                cm.CommandText = BuildSlipText(CInt(row("selfreg_id")), CStr(row("selfreg_伝票番号")), Now.ToString("yyyy/MM/dd HH:mm:ss"),
+                                               operation, before, GetPaymentTypeLabel(payment_type) & " " & settlement_type)
+                cm.ExecuteNonQuery()
+            End Using
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, _errorTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Return
+        End Try
+
+        '次の伝票のために画面をクリア
+        tbx_unique_no.Text = ""
+        tbx_unique_no.Focus()
+
+    End Sub
 
     ''' <summary>
     ''' 支払種別を取得します。
