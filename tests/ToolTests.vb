@@ -1,0 +1,95 @@
+' The tool's jobs behind its start-up check (whose hidden strings can't pass here): the tests
+' create the forms themselves and click through the program's own handlers.
+Public Class ToolTests
+    Private Const SlipNo As String = "2026120100000001"
+
+    Public Sub New()
+        TestDb.Scalar("DELETE FROM selfreg_settlement")
+    End Sub
+
+    ' Clicks a button through its handlers and closes the message boxes it opens; returns how many.
+    Private Shared Function Click(button As Button) As Integer
+        Dim closed As Integer = 0
+        Using timer As New Timer With {.Interval = 200}
+            AddHandler timer.Tick, Sub()
+                                       For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
+                                           If f.GetType().Name = "MessageBoxForm" Then f.Close() : closed += 1
+                                       Next
+                                   End Sub
+            timer.Start()
+            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty})
+        End Using
+        Return closed
+    End Function
+
+    <Fact>
+    Public Sub LoginAcceptsAKnownOperatorOnly()
+        Using login As New PasswordForm
+            login.tbx_name.Text = "担当者1"
+            login.tbx_password.Text = "9999"
+            Click(login.btn_ok)
+            Assert.NotEqual(DialogResult.OK, login.DialogResult)
+            Assert.NotEqual("", login.lbl_message.Text)
+
+            login.tbx_password.Text = "1234"
+            Click(login.btn_ok)
+            Assert.Equal(DialogResult.OK, login.DialogResult)
+            Assert.Equal("担当者1", login.StartupMessage)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SlipNumberFillsTheScreenInAddMode()
+        Using main As New FormMain("担当者1")
+            main.tbx_unique_no.Text = SlipNo.Substring(0, 15)
+            Assert.False(main.btn_confirm.Enabled)
+            main.tbx_unique_no.Text = "2026120199999999"
+            Assert.Equal("", main.lbl_sales_id.Text)
+            Assert.False(main.btn_confirm.Enabled)
+
+            main.tbx_unique_no.Text = SlipNo
+            Assert.Equal("1", main.lbl_sales_id.Text)
+            Assert.Equal("K0001", main.lbl_karte_no.Text)
+            Assert.Equal("顧客 太郎", main.lbl_cust_name.Text)
+            Assert.Equal("ポチ", main.lbl_pet_name.Text)
+            Assert.Equal("2026/12/01", main.lbl_sales_date.Text)
+            Assert.Equal("2026/12/01 10:15:00", main.tbx_create_datetime.Text)
+            Assert.Equal("5,500", main.lbl_selefreg_amount.Text)
+            Assert.Equal(-1, main.cbbx_payment_type.SelectedIndex)
+            Assert.True(main.btn_confirm.Enabled)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub AddSavesTheSettlement()
+        Using main As New FormMain("担当者1")
+            main.tbx_unique_no.Text = SlipNo
+            main.cbbx_payment_type.SelectedIndex = 2
+            main.tbx_settlement_type.Text = "VISA"
+            ' the operation log's SQL is hidden, so writing the log fails along its error path
+            Assert.Equal(1, Click(main.btn_pay_off_dta_add))
+        End Using
+        Assert.Equal(3L, TestDb.Scalar("SELECT selfreg_支払種別 FROM selfreg_settlement WHERE selfreg_id = 1"))
+        Assert.Equal("VISA", TestDb.Scalar("SELECT selfreg_決済種別 FROM selfreg_settlement WHERE selfreg_id = 1"))
+    End Sub
+
+    <Fact>
+    Public Sub SavedSettlementOpensInEditModeAndEditChangesIt()
+        TestDb.Scalar("INSERT INTO selfreg_settlement VALUES (1, 2, @p0)", "その他")
+        Using main As New FormMain("担当者1")
+            main.tbx_unique_no.Text = SlipNo
+            Assert.Equal(1, main.cbbx_payment_type.SelectedIndex)
+            Assert.Equal("2", main.cbbx_payment_type.Tag)
+            Assert.Equal("その他", main.tbx_settlement_type.Text)
+            Assert.Equal("その他", main.tbx_settlement_type.Tag)
+            Assert.True(main.btn_confirm.Enabled)
+
+            main.cbbx_payment_type.SelectedIndex = 3
+            main.tbx_settlement_type.Text = "小切手A"
+            Click(main.btn_pay_off_dta_edit)
+        End Using
+        Assert.Equal(4L, TestDb.Scalar("SELECT selfreg_支払種別 FROM selfreg_settlement WHERE selfreg_id = 1"))
+        Assert.Equal("小切手A", TestDb.Scalar("SELECT selfreg_決済種別 FROM selfreg_settlement WHERE selfreg_id = 1"))
+        Assert.Equal(1L, TestDb.Scalar("SELECT COUNT(*) FROM selfreg_settlement"))
+    End Sub
+End Class
