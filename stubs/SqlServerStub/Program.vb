@@ -166,55 +166,25 @@ Module Program
         Execute(db, answer, CStr(values(0)), parameters, True)
     End Sub
 
-    ' Reads one parameter's TYPE_INFO and value, for the types that AddWithValue sends.
+    ' Reads one parameter's TYPE_INFO and value, for the types that the project's AddWithValue
+    ' calls send: Integer and Long (INTN), String (NVARCHAR).
     Private Function ReadValue(r As BinaryReader) As Object
         Dim type As Byte = r.ReadByte()
         Select Case type
-            Case &H26, &H68, &H6D ' INTN, BITN, FLTN
+            Case &H26
                 r.ReadByte()
                 Dim length As Byte = r.ReadByte()
                 If length = 0 Then Return DBNull.Value
                 Dim data As Byte() = r.ReadBytes(length)
-                Select Case True
-                    Case type = &H6D AndAlso length = 4 : Return CDbl(BitConverter.ToSingle(data, 0))
-                    Case type = &H6D : Return BitConverter.ToDouble(data, 0)
-                    Case length = 1 : Return CLng(data(0))
-                    Case length = 2 : Return CLng(BitConverter.ToInt16(data, 0))
-                    Case length = 4 : Return CLng(BitConverter.ToInt32(data, 0))
-                    Case Else : Return BitConverter.ToInt64(data, 0)
-                End Select
-            Case &HE7, &HEF, &HA7, &HAF, &H63 ' NVARCHAR, NCHAR, VARCHAR, CHAR, NTEXT
-                Dim data As Byte() = If(type = &H63, ReadText(r), ReadCharData(r))
-                If data Is Nothing Then Return DBNull.Value
-                Return If(type = &HA7 OrElse type = &HAF, Encoding.Latin1.GetString(data), Encoding.Unicode.GetString(data))
+                Return If(length = 4, CLng(BitConverter.ToInt32(data, 0)), BitConverter.ToInt64(data, 0))
+            Case &HE7
+                r.ReadUInt16() : r.ReadBytes(5)
+                Dim length As UShort = r.ReadUInt16()
+                If length = &HFFFF Then Return DBNull.Value
+                Return Encoding.Unicode.GetString(r.ReadBytes(length))
             Case Else
                 Throw New NotSupportedException("parameter type 0x" & type.ToString("X2") & " is not served by the stand-in")
         End Select
-    End Function
-
-    Private Function ReadCharData(r As BinaryReader) As Byte()
-        Dim maxLength As UShort = r.ReadUInt16()
-        r.ReadBytes(5)
-        If maxLength <> &HFFFF Then
-            Dim length As UShort = r.ReadUInt16()
-            Return If(length = &HFFFF, Nothing, r.ReadBytes(length))
-        End If
-        ' (max): partly length-prefixed chunks up to an empty one
-        If r.ReadUInt64() = ULong.MaxValue Then Return Nothing
-        Dim data As New MemoryStream
-        Do
-            Dim chunk As Integer = r.ReadInt32()
-            If chunk = 0 Then Return data.ToArray()
-            data.Write(r.ReadBytes(chunk))
-        Loop
-    End Function
-
-    Private Function ReadText(r As BinaryReader) As Byte()
-        r.ReadInt32() : r.ReadBytes(5)
-        Dim pointer As Byte = r.ReadByte()
-        If pointer = 0 Then Return Nothing
-        r.ReadBytes(pointer + 8)
-        Return r.ReadBytes(r.ReadInt32())
     End Function
 #End Region
 
@@ -249,12 +219,11 @@ Module Program
         End If
     End Sub
 
-    ' The SQL Server type a SQLite column is sent as: bigint, bit, float or nvarchar.
+    ' The SQL Server type a SQLite column is sent as: bigint, bit or nvarchar.
     Private Function ColumnType(reader As SqliteDataReader, i As Integer) As Byte
         Dim name As String = reader.GetDataTypeName(i).ToUpperInvariant()
         If name.Contains("BIT") OrElse name.Contains("BOOL") Then Return &H68
         If name.Contains("INT") Then Return &H26
-        If name.Contains("REAL") OrElse name.Contains("FLOA") OrElse name.Contains("DOUB") Then Return &H6D
         Return &HE7
     End Function
 
@@ -266,7 +235,7 @@ Module Program
             types(i) = ColumnType(reader, i)
             w.Write(0UI) : w.Write(CUShort(1)) : w.Write(types(i))
             Select Case types(i)
-                Case &H26, &H6D : w.Write(CByte(8))
+                Case &H26 : w.Write(CByte(8))
                 Case &H68 : w.Write(CByte(1))
                 Case Else : w.Write(CUShort(8000)) : w.Write(Collation)
             End Select
@@ -284,7 +253,6 @@ Module Program
                 End If
                 Select Case types(i)
                     Case &H26 : w.Write(CByte(8)) : w.Write(CLng(value))
-                    Case &H6D : w.Write(CByte(8)) : w.Write(CDbl(value))
                     Case &H68 : w.Write(CByte(1)) : w.Write(If(CLng(value) <> 0, CByte(1), CByte(0)))
                     Case Else
                         Dim text As Byte() = Encoding.Unicode.GetBytes(Convert.ToString(value, Globalization.CultureInfo.InvariantCulture))
