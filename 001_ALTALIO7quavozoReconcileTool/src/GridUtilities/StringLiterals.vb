@@ -1,5 +1,5 @@
 ' Stand-in: the tool's own strings are hidden from a reader and are not decoded here
-' (see DEVELOPERS.md and the README). Each LiteralAt... member stands for one hidden
+' (see the README). Each LiteralAt... member stands for one hidden
 ' string and returns String.Empty; DummyButtonName gives the dummy button's name.
 Namespace GridUtilities
 Friend NotInheritable Class StringLiterals
