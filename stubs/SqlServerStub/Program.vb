@@ -38,7 +38,7 @@ Module Program
     Private Sub Serve(client As TcpClient)
         Using connection As TcpClient = client, db As New SqliteConnection(_connectionString)
             db.Open()
-            Dim stream As NetworkStream = client.GetStream()
+            Dim stream As NetworkStream = connection.GetStream()
             Try
                 Do
                     Dim type As Byte
