@@ -7,6 +7,8 @@
 set -euo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all   # lets the code's backslash paths through
+unset LC_ALL; export LANG=ja_JP.UTF-8   # the programs' own culture, ja-JP: dates read yyyy/MM/dd
+export DOTNET_CLI_UI_LANGUAGE=en        # the SDK's messages stay English (.ci/run reads its summary)
 PORT=14333
 TOOL=001_ALTALIO7quavozoReconcileTool/src
 EXAMPLE=002_SelrerixCommon64/example

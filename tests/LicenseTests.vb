@@ -33,6 +33,20 @@ Public Class LicenseTests
         Assert.Equal(expiry, CDate(result(2)))
     End Sub
 
+    ' An expiry on 12/31 runs 7 days longer; the check rewrites the stored date, which must keep
+    ' reading yyyy/MM/dd (the program's ja-JP culture) for the rule to hold on the next check.
+    <Fact>
+    Public Sub YearEndExpiryKeepsItsExtraDaysOnEveryCheck()
+        Dim yearEnd As String = Today.Year & "/12/31"
+        License.SetTerminateDate(License.CheckType.Trial, yearEnd)
+        Dim expected As Integer = (New Date(Today.Year + 1, 1, 7) - Today).Days
+        Assert.True(License.IsInExpireDate(0))
+        Assert.Equal(expected, License.GetRunRestDate)
+        Assert.True(License.IsInExpireDate(0))
+        Assert.Equal(expected, License.GetRunRestDate)
+        Assert.Equal(yearEnd, Crypto.DecryptString(Common.GetRegValue("System", "RCode-d", ""), PW))
+    End Sub
+
     <Fact>
     Public Sub TrialPastItsDateIsExpired()
         Assert.True(License.SetTerminateDate(License.CheckType.Trial, Today.AddDays(-1).ToString("yyyy/MM/dd")))

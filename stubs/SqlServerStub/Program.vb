@@ -13,6 +13,15 @@ Module Program
     Private _connectionString As String
 
     Sub Main(args As String())
+        ' the port first: a stand-in that can't have it leaves the database of the one that holds it alone
+        Dim listener As New TcpListener(IPAddress.Loopback, Integer.Parse(args(0)))
+        Try
+            listener.Start()
+        Catch ex As SocketException
+            Console.Error.WriteLine("SQL Server stand-in not started: 127.0.0.1:" & args(0) & ": " & ex.Message)
+            Environment.Exit(1)
+        End Try
+
         Dim dbPath As String = Path.Combine(AppContext.BaseDirectory, "stub.db")
         File.Delete(dbPath)
         _connectionString = "Data Source=" & dbPath
@@ -24,8 +33,6 @@ Module Program
             End Using
         End Using
 
-        Dim listener As New TcpListener(IPAddress.Loopback, Integer.Parse(args(0)))
-        listener.Start()
         Console.WriteLine("SQL Server stand-in listening on 127.0.0.1:" & args(0))
         Do
             Dim client As TcpClient = listener.AcceptTcpClient()
