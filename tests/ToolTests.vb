@@ -7,20 +7,31 @@ Public Class ToolTests
         TestDb.Scalar("DELETE FROM selfreg_settlement")
     End Sub
 
-    ' Clicks a button through its handlers and closes the message boxes it opens; returns how many.
-    Private Shared Function Click(button As Button) As Integer
-        Dim closed As Integer = 0
+    ' Runs an action and answers each modal dialog that it opens; returns the dialogs' type names.
+    Private Shared Function Answering(action As Action, Optional answer As DialogResult = DialogResult.OK) As List(Of String)
+        Dim answered As New List(Of String)
         Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick, Sub()
                                        For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                           If f.GetType().Name = "MessageBoxForm" Then f.Close() : closed += 1
+                                           If f.Modal Then answered.Add(f.GetType().Name) : f.DialogResult = answer
                                        Next
                                    End Sub
             timer.Start()
-            GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty})
+            action()
         End Using
-        Return closed
+        Return answered
     End Function
+
+    ' Clicks a button through its handlers and answers the message boxes it opens; returns how many.
+    Private Shared Function Click(button As Button, Optional answer As DialogResult = DialogResult.OK) As Integer
+        Return Answering(Sub() GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty}), answer).Count
+    End Function
+
+    <Fact>
+    Public Sub StartEndsAtTheStartUpCheckBeforeTheLogin()
+        ' the check's hidden registry value can't pass here: one error box, and no login
+        Assert.Equal({"MessageBoxForm"}, Answering(AddressOf Program.Main))
+    End Sub
 
     <Fact>
     Public Sub LoginAcceptsAKnownOperatorOnly()
@@ -91,5 +102,55 @@ Public Class ToolTests
         Assert.Equal(4L, TestDb.Scalar("SELECT selfreg_支払種別 FROM selfreg_settlement WHERE selfreg_id = 1"))
         Assert.Equal("小切手A", TestDb.Scalar("SELECT selfreg_決済種別 FROM selfreg_settlement WHERE selfreg_id = 1"))
         Assert.Equal(1L, TestDb.Scalar("SELECT COUNT(*) FROM selfreg_settlement"))
+    End Sub
+
+    <Fact>
+    Public Sub HistoryButtonKeepsOneHistoryScreen()
+        Using main As New FormMain("担当者1")
+            Click(main.btn_history)
+            Dim history As FormHistory = Application.OpenForms.OfType(Of FormHistory).Single()
+            Dim grid As DataGridView = history.DataGridView1
+            Assert.Equal({"selfreg_edit_log_id", "sales_id", "sales_売上年月日", "sales_カルテ番号", "sales_顧客姓名", "sales_ペット名", "selfreg_id", "selfreg_伝票番号",
+                          "selfreg_edit_log_日時", "selfreg_edit_log_作業者名", "selfreg_edit_log_操作", "selfreg_edit_log_変更前", "selfreg_edit_log_変更後"},
+                         grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.Name))
+            Assert.Equal(42, grid.RowTemplate.Height)
+            Assert.Equal(DataGridViewContentAlignment.MiddleCenter, grid.Columns(10).DefaultCellStyle.Alignment)
+            ' the history query is hidden: no rows
+            Assert.Equal(0, grid.Rows.Count)
+
+            ' a second click reloads the same screen, which clears what it showed
+            grid.Rows.Add()
+            Click(main.btn_history)
+            Assert.Same(history, Application.OpenForms.OfType(Of FormHistory).Single())
+            Assert.Equal(0, grid.Rows.Count)
+
+            history.Close()
+            Assert.True(history.IsDisposed)
+            Click(main.btn_history)
+            Dim reopened As FormHistory = Application.OpenForms.OfType(Of FormHistory).Single()
+            Assert.NotSame(history, reopened)
+            reopened.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub CloseButtonAsksFirst()
+        Using main As New FormMain("担当者1")
+            Assert.Equal(1, Click(main.btn_close, DialogResult.No))
+            Assert.False(main.IsDisposed)
+            Assert.Equal(1, Click(main.btn_close, DialogResult.Yes))
+            Assert.True(main.IsDisposed)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub PasteLabelLooksUpTheCopiedSlipNumber()
+        Using main As New FormMain("担当者1")
+            Clipboard.SetText(SlipNo)
+            ' the label's text is hidden, so it has no width to click: raise its MouseClick
+            GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(main.lbl_paste, {New MouseEventArgs(MouseButtons.Left, 1, 0, 0, 0)})
+            Assert.Equal(SlipNo, main.tbx_unique_no.Text)
+            Assert.Equal("1", main.lbl_sales_id.Text)
+        End Using
     End Sub
 End Class
