@@ -18,6 +18,17 @@ Public Class LibraryTests
         Assert.False(File.Exists(plain))
         Assert.True(Crypto.DecryptFile(plain & ".enc", plain, "password"))
         Assert.Equal(text, File.ReadAllText(plain))
+
+        ' a file too short for the header move, or one held open elsewhere, is refused and kept
+        File.WriteAllText(plain, "short")
+        Dim encrypted As Boolean = True
+        Assert.Equal(1, ToolTests.Answering(Sub() encrypted = Crypto.EncryptFile(plain, plain & ".enc", "password")).Count)
+        Assert.False(encrypted)
+        Using File.Open(plain, FileMode.Open, FileAccess.Read, FileShare.None)
+            Assert.Equal(1, ToolTests.Answering(Sub() encrypted = Crypto.EncryptFile(plain, plain & ".enc", "password")).Count)
+        End Using
+        Assert.False(encrypted)
+        Assert.Equal("short", File.ReadAllText(plain))
     End Sub
 
     <Fact>
@@ -47,6 +58,39 @@ Public Class LibraryTests
             Assert.Equal(276, image.Width)
             Assert.Equal(12, image.Height)
         End Using
+    End Sub
+
+    ' Reads the barcode back, one entry a block: its bars at offsets 0, 4 and 8 as L (long),
+    ' U (upper), D (lower), T (timing) or a blank.
+    Private Shared Function Bars(postcode As String, address As String) As String()
+        Using image As Drawing.Bitmap = CType(CustBarCode.GetCustBarCode(postcode, address, ""), Drawing.Bitmap)
+            Return Enumerable.Range(0, 23).Select(Function(block) String.Concat({0, 4, 8}.Select(
+                Function(offset)
+                    Dim x As Integer = block * 12 + offset
+                    Dim top As Boolean = image.GetPixel(x, 0).R = 0, bottom As Boolean = image.GetPixel(x, 11).R = 0
+                    Return If(top, If(bottom, "L", "U"), If(bottom, "D", If(image.GetPixel(x, 6).R = 0, "T", " ")))
+                End Function))).ToArray()
+        End Using
+    End Function
+
+    <Theory>
+    <InlineData("三丁目5番", "3-5")>
+    <InlineData("緑町三丁目", "3")>
+    <InlineData("緑町3丁目二十番地", "3-20")>
+    <InlineData("A棟12号", "A12")>
+    Public Sub BarcodeReducesTheAddressToItsNumbers(address As String, reduced As String)
+        Assert.Equal(Bars("1000001", reduced), Bars("1000001", address))
+    End Sub
+
+    <Fact>
+    Public Sub BarcodeGivesALetterTwoBlocksAndCutsTheAddressAt13()
+        ' A is CC1 then 0, ten CC4 pad the address part to 13 codes, and the check digit is CC7
+        Dim blocks As String() = Bars("1000001", "A1")
+        Assert.Equal({"DUT", "LTT", "LLT", "TDU"}, blocks.Skip(8).Take(4))
+        Assert.Equal("TTL", blocks(21))
+        ' 15 codes: the last two are cut, so the check digit (5) and the stop code fit
+        blocks = Bars("1000001", "1-2-3-4-5-6-7-8")
+        Assert.Equal({"LTL", "DL "}, blocks.Skip(21))
     End Sub
 
     <Theory>

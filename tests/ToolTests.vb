@@ -8,7 +8,7 @@ Public Class ToolTests
     End Sub
 
     ' Runs an action and answers each modal dialog that it opens; returns the dialogs' type names.
-    Private Shared Function Answering(action As Action, Optional answer As DialogResult = DialogResult.OK) As List(Of String)
+    Friend Shared Function Answering(action As Action, Optional answer As DialogResult = DialogResult.OK) As List(Of String)
         Dim answered As New List(Of String)
         Using timer As New Timer With {.Interval = 200}
             AddHandler timer.Tick, Sub()
@@ -107,7 +107,8 @@ Public Class ToolTests
     <Fact>
     Public Sub HistoryButtonKeepsOneHistoryScreen()
         Using main As New FormMain("担当者1")
-            Click(main.btn_history)
+            ' the history query is hidden: its error is shown, and no rows
+            Assert.Equal(1, Click(main.btn_history))
             Dim history As FormHistory = Application.OpenForms.OfType(Of FormHistory).Single()
             Dim grid As DataGridView = history.DataGridView1
             Assert.Equal({"selfreg_edit_log_id", "sales_id", "sales_売上年月日", "sales_カルテ番号", "sales_顧客姓名", "sales_ペット名", "selfreg_id", "selfreg_伝票番号",
@@ -115,7 +116,6 @@ Public Class ToolTests
                          grid.Columns.Cast(Of DataGridViewColumn).Select(Function(c) c.Name))
             Assert.Equal(42, grid.RowTemplate.Height)
             Assert.Equal(DataGridViewContentAlignment.MiddleCenter, grid.Columns(10).DefaultCellStyle.Alignment)
-            ' the history query is hidden: no rows
             Assert.Equal(0, grid.Rows.Count)
 
             ' a second click reloads the same screen, which clears what it showed

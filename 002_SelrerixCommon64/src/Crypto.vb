@@ -37,6 +37,8 @@ Partial Public Class Crypto
             System.Reflection.Assembly.GetExecutingAssembly().Location) & _
             "\" & System.IO.Path.GetRandomFileName() & ".tmp"
 
+        Dim fileOut As System.IO.FileStream = Nothing
+        Dim fileIn As System.IO.FileStream = Nothing
         '暗号化する
         Try
             'RijndaelManagedオブジェクトを作成
@@ -53,7 +55,7 @@ Partial Public Class Crypto
             rijndael.IV = iv
 
             '暗号化されたファイルを書き込むためのFileStreamを開く
-            Dim fileOut As New System.IO.FileStream(tmpFileName, _
+            fileOut = New System.IO.FileStream(tmpFileName, _
                 System.IO.FileMode.Create, System.IO.FileAccess.Write)
             'CryptoStreamを作成
             Dim encryptor As System.Security.Cryptography.ICryptoTransform = _
@@ -63,7 +65,7 @@ Partial Public Class Crypto
                 System.Security.Cryptography.CryptoStreamMode.Write)
 
             '入力ファイルを開く
-            Dim fileIn As New System.IO.FileStream(str1, _
+            fileIn = New System.IO.FileStream(str1, _
                 System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
             '入力ファイルからの読み込みとストリームへの書き込みを行う
@@ -82,19 +84,17 @@ Partial Public Class Crypto
             encryptor.Dispose()
             fileOut.Close()
         Catch ex As Exception
-            '元ファイルが存在する時は、削除しておく
-            If System.IO.File.Exists(str1) Then
-                System.IO.File.Delete(str1)
+            '開いたファイルを閉じ、一時ファイルが存在する時は、削除しておく
+            If fileIn IsNot Nothing Then fileIn.Close()
+            If fileOut IsNot Nothing Then fileOut.Close()
+            If System.IO.File.Exists(tmpFileName) Then
+                System.IO.File.Delete(tmpFileName)
             End If
             MsgBox("バックアップデータ作成中にエラーが発生しました(データ作成A-1):" + vbCrLf + _
                    "エラー情報：" + ex.Message, MsgBoxStyle.Exclamation + MsgBoxStyle.OkOnly, "DLLエラー")
             '_encryptFile失敗
             Return False
         End Try
-        '元ファイル削除
-        If System.IO.File.Exists(str1) Then
-            System.IO.File.Delete(str1)
-        End If
 
         If Not CreateHeaderByteMoveFile_Rev0005(tmpFileName, str2) Then
             '一時ファイルが存在する時は、削除しておく
@@ -102,6 +102,10 @@ Partial Public Class Crypto
                 System.IO.File.Delete(tmpFileName)
             End If
             Return False
+        End If
+        '暗号化されたファイルができてから元ファイル削除
+        If System.IO.File.Exists(str1) Then
+            System.IO.File.Delete(str1)
         End If
         '_encryptFile(DLL)完了
         Return True
@@ -526,15 +530,20 @@ Partial Public Class Crypto
 
         '一時ファイル作成
         If Not CreateFooterByteMoveFile_Rev0005(str1, tmpFileName) Then
+            '途中まで書いた一時ファイルを削除
+            If System.IO.File.Exists(tmpFileName) Then
+                System.IO.File.Delete(tmpFileName)
+            End If
             Return False
         End If
 
+        Dim fileCRT As System.IO.FileStream = Nothing
         Try
             '復号化する
             'RijndaelManagedオブジェクトを作成
             '復号化に失敗すると例外CryptographicExceptionが発生
 
-            Dim fileCRT As New System.IO.FileStream(tmpFileName, _
+            fileCRT = New System.IO.FileStream(tmpFileName, _
                 System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim rijndael As System.Security.Cryptography.RijndaelManaged = _
                 New System.Security.Cryptography.RijndaelManaged()
@@ -591,6 +600,11 @@ Partial Public Class Crypto
             fileCRT.Close()
 
         Catch ex As Exception
+            '一時ファイルを閉じて削除
+            If fileCRT IsNot Nothing Then fileCRT.Close()
+            If System.IO.File.Exists(tmpFileName) Then
+                System.IO.File.Delete(tmpFileName)
+            End If
             MessageBox.Show("復元データ作成中にエラーが発生しました(DLLエラー：データ作成B-1):" + vbCrLf + _
                             "エラー情報：" + ex.Message, "DLLエラー", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
 

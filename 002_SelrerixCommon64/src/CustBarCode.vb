@@ -26,16 +26,16 @@ Public Class CustBarCode
 #Region "外部エントリ"
     ''' <summary>
     ''' Returns Nothing if the postcode is not 7 characters after hyphens are removed, if its last
-    ''' four characters are 0000, if addr is empty, or if drawing throws. Otherwise the caller owns
-    ''' the new Bitmap.
+    ''' four characters are 0000, if addr is empty, or if drawing throws, and msg then says why.
+    ''' Otherwise the caller owns the new Bitmap.
     ''' </summary>
-    Public Shared Function GetCustBarCode(postcode As String, addr As String, msg As String) As Image
+    Public Shared Function GetCustBarCode(postcode As String, addr As String, ByRef msg As String) As Image
         Return _GetCustBarCode(postcode, addr, msg)
     End Function
 #End Region
 
 #Region "事前チェックとメインルーチン"
-    Private Shared Function _GetCustBarCode(postcode As String, addr As String, msg As String) As Image
+    Private Shared Function _GetCustBarCode(postcode As String, addr As String, ByRef msg As String) As Image
         Dim pos_x As Integer, i As Integer
 
         Dim addr_text As String
@@ -99,17 +99,25 @@ Public Class CustBarCode
 
                 '住所のバーコード描画
                 addr_list = New List(Of String)
-                ' addr_text holds only 0-9, A-Z and "-" here, one entry per character.
+                ' addr_text holds only 0-9, A-Z and "-" here. A letter takes two entries, a control
+                ' code and a digit (A is CC1 0, K is CC2 0, U is CC3 0), and the rest one each.
                 For Each s As Char In addr_text.ToArray
-                    addr_list.Add(CStr(s))
+                    If s >= "A"c AndAlso s <= "Z"c Then
+                        addr_list.Add("CC" & CStr((Asc(s) - 65) \ 10 + 1))
+                        addr_list.Add(CStr((Asc(s) - 65) Mod 10))
+                    Else
+                        addr_list.Add(CStr(s))
+                    End If
                 Next
 
-                ' Pads the address part to exactly 13 codes with CC4. Example: "11-3" gives 4
-                ' entries, so 9 CC4 are added. Each padding code counts 14 in the check digit.
+                ' Pads the address part to exactly 13 codes with CC4, or cuts it there. Example: "11-3"
+                ' gives 4 entries, so 9 CC4 are added. Each padding code counts 14 in the check digit.
                 If addr_list.Count < 13 Then
                     For i = addr_list.Count To 12
                         addr_list.Add("CC4")
                     Next
+                Else
+                    addr_list.RemoveRange(13, addr_list.Count - 13)
                 End If
 
                 For i = 0 To addr_list.Count - 1
@@ -208,12 +216,12 @@ Public Class CustBarCode
             intNumber = 0
             intUnit = 0
             If intCount > 0 Then    '単語が存在する
-                For intJ = intCount - 1 To 0 Step -1   ' "丁","丁目","番","番地","号","地割","線"の直前文字から左に向かって処理
+                For intJ = intCount - 1 To 1 Step -1   ' "丁","丁目","番","番地","号","地割","線"の直前文字から左に向かって処理
                     strCharacter = Mid(strAddress, intJ, 1) '一文字取り出し
-                    strOld = Mid(strAddress, intJ - 1, 2)   '二文字取り出し
-                    ' The scan reads right to left, and intUnit counts the characters consumed.
-                    ' Example 十一番: 一 gives 1, then 十 with intUnit 1 adds 10, giving 11 with
-                    ' intUnit 2.
+                    strOld = Mid(strAddress, Math.Max(intJ - 1, 1), 2)   '二文字取り出し
+                    ' The scan reads right to left, and intUnit counts the numerals read, a tens pair
+                    ' as one. Example 十一番: 一 gives 1, then 十 with intUnit 1 adds 10, giving 11
+                    ' with intUnit 2.
                     If strCharacter = "一" Then
                         intNumber = intNumber + 1 + (intUnit * 10)
                     ElseIf strCharacter = "二" Then
@@ -234,30 +242,30 @@ Public Class CustBarCode
                         intNumber = intNumber + 9 + (intUnit * 10)
                     ElseIf strCharacter = "十" Then
                         ' 二十 to 九十 are read as one pair: intJ steps over the multiplier. The tens
-                        ' are added only when intUnit is 1, meaning one digit sat to their right.
+                        ' are added when at most one digit sat to their right.
                         If strOld = "二十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 20
+                            If intUnit <= 1 Then intNumber = intNumber + 20
                             intJ = intJ - 1
                         ElseIf strOld = "三十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 30
+                            If intUnit <= 1 Then intNumber = intNumber + 30
                             intJ = intJ - 1
                         ElseIf strOld = "四十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 40
+                            If intUnit <= 1 Then intNumber = intNumber + 40
                             intJ = intJ - 1
                         ElseIf strOld = "五十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 50
+                            If intUnit <= 1 Then intNumber = intNumber + 50
                             intJ = intJ - 1
                         ElseIf strOld = "六十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 60
+                            If intUnit <= 1 Then intNumber = intNumber + 60
                             intJ = intJ - 1
                         ElseIf strOld = "七十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 70
+                            If intUnit <= 1 Then intNumber = intNumber + 70
                             intJ = intJ - 1
                         ElseIf strOld = "八十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 80
+                            If intUnit <= 1 Then intNumber = intNumber + 80
                             intJ = intJ - 1
                         ElseIf strOld = "九十" Then
-                            If intUnit = 1 Then intNumber = intNumber + 90
+                            If intUnit <= 1 Then intNumber = intNumber + 90
                             intJ = intJ - 1
                         Else
                             ' A lone 十 with nothing to its right is 10. After one digit it adds
@@ -273,11 +281,12 @@ Public Class CustBarCode
                     End If
                     intUnit = intUnit + 1
                 Next intJ
-                ' The prefix is cut at intCount-1-intUnit, which drops the numerals that were
-                ' read. Example X十一番: intCount 4 and intUnit 2 keep "X", giving X11番.
+                ' The prefix is cut at intJ, the last character that is not a numeral read, which
+                ' drops the numerals that were read, a tens pair included. Example X十一番: intJ 1
+                ' keeps "X", giving X11番.
                 If intNumber > 0 Then
                     '漢数字を算用数字に変換:strLetterは漢数字に続く"丁","丁目","番","番地","号","地割","線","の","ノ"
-                    str = Mid(strAddress, 1, intCount - 1 - intUnit) & Trim(Str(intNumber)) & Mid(strAddress, intCount)
+                    str = Mid(strAddress, 1, intJ) & Trim(Conversion.Str(intNumber)) & Mid(strAddress, intCount)
                     strAddress = str
                 End If
             End If
@@ -370,7 +379,7 @@ Public Class CustBarCode
         Next intI
 
         '予定に「1」の前にハイフンは付けない．(例-1)
-        For intI = intLen To 1 Step -1
+        For intI = intLen To 2 Step -1
             strCharacter = Mid(strAddress, intI, 1)  '1文字取り出し
             If (Asc(strCharacter) >= 65 And Asc(strCharacter) <= 90) Then
                 intI = intI - 1
@@ -403,7 +412,7 @@ Public Class CustBarCode
         strAddress = str
 
         '依田七46の「-x」を削除
-        For intI = intLen To intLen - 1 Step -1
+        For intI = intLen To Math.Max(intLen - 1, 1) Step -1
             strCharacter = Mid(strAddress, intI, 2)
 
             If (Asc(strCharacter.Substring(0, 1)) >= 48 And Asc(strCharacter.Substring(0, 1)) <= 57) And Mid(strCharacter, 2, 1) = "F" Then

@@ -109,6 +109,7 @@ Public Class FormHistory
             End If
 
         Catch ex As Exception
+            MessageBox.Show(ex.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         Finally
 
             Me.DataGridView1.ResumeLayout()
