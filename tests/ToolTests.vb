@@ -45,7 +45,7 @@ Public Class ToolTests
             login.tbx_password.Text = "1234"
             Click(login.btn_ok)
             Assert.Equal(DialogResult.OK, login.DialogResult)
-            Assert.Equal("担当者1", login.StartupMessage)
+            Assert.Equal("担当者1", login.EditorName)
         End Using
     End Sub
 

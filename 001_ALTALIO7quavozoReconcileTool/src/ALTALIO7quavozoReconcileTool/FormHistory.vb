@@ -8,7 +8,7 @@ Public Class FormHistory
         ' InitializeComponent() 呼び出しの後で初期化を追加します。
     End Sub
     'フォームロード処理
-    Private Sub FormListHistory_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub FormHistory_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         ' Formatting runs before loading so the 42-pixel row height applies to every added row.
         DataFormatInit()
         KensakuKekka()
@@ -85,7 +85,7 @@ Public Class FormHistory
 
                         .CommandText =
                             StringLiterals.LiteralAt340Len28() &
-                            AppConfig.M &
+                            AppConfig.EditLogTable &
                             StringLiterals.LiteralAt9512Len64()
                         newDataDT.Load(.ExecuteReader)
                     End With

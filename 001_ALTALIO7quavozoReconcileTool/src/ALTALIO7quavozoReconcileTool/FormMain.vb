@@ -102,7 +102,7 @@ Partial Public Class FormMain
             Return
         End Try
 
-        cu()
+        InitializeScreen()
 
         'ログインの担当者を表示
         Me.lbl_editor.Text = _editorName
@@ -114,7 +114,7 @@ Partial Public Class FormMain
     ''' <summary>
     ''' 画面の初期設定を行います。操作履歴テーブルがなければ作成します。
     ''' </summary>
-    Private Sub cu()
+    Private Sub InitializeScreen()
 
         ResetControls()
 
@@ -122,7 +122,7 @@ Partial Public Class FormMain
             Try
                 Using cn As New SqlConnection(AppConfig.ConnectionString)
                     cn.Open()
-                    BuildCommand(cn.CreateCommand())
+                    CreateEditLogTable(cn.CreateCommand())
                 End Using
             Catch ex As Exception
                 MessageBox.Show(ex.Message, _errorTitle, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -132,17 +132,17 @@ Partial Public Class FormMain
     End Sub
 
     ''' <summary>
-    ''' SQLを作成して実行します。
+    ''' 操作履歴テーブルを作成します。
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub BuildCommand(ByVal oSqlCommand As SqlCommand)
+    Private Sub CreateEditLogTable(ByVal oSqlCommand As SqlCommand)
 
         Try
             '変数宣言
             Dim sbSQL As New StringBuilder
 
             'SQLの作成
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7622Len26()) & AppConfig.M)
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7622Len26()) & AppConfig.EditLogTable)
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt20Len4()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7298Len120()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt1130Len50()))
@@ -533,7 +533,7 @@ Partial Public Class FormMain
     ''' <param name="sender">イベントの発生元</param>
     ''' <param name="e">イベントの追加情報</param>
     ''' <remarks></remarks>
-    Private Sub HandleSettleTypeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_confirm.Click
+    Private Sub HandleConfirmClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles btn_confirm.Click
 
         gbx_pay_settle_type.BringToFront()
         gbx_pay_settle_type.Visible = True
@@ -546,17 +546,17 @@ Partial Public Class FormMain
 #Region "精算確認"
 
     ''' <summary>
-    ''' 伝票の文字列を作成します
+    ''' 操作履歴を書き込むSQLを作成します
     ''' </summary>
-    ''' <param name="payment_type">支払種別</param>
-    ''' <param name="settlement_type">決済種別</param>
-    ''' <param name="cash_deposit_slip_no">入金伝票番号</param>
-    ''' <param name="credit_auth_slip_no">クレジットカード売上票番号</param>
-    ''' <param name="cash_deposit_image_no">入金伝票画像No</param>
-    ''' <param name="credit_auth_slip_image_no">クレジットカード売上票画像No</param>
+    ''' <param name="selfreg_id">セルフレジID</param>
+    ''' <param name="slip_no">伝票番号</param>
+    ''' <param name="edit_datetime">日時</param>
+    ''' <param name="operation">操作</param>
+    ''' <param name="before">変更前</param>
+    ''' <param name="after">変更後</param>
     ''' <remarks></remarks>
-    Private Function BuildSlipText(ByVal payment_type As Integer, ByVal settlement_type As String, ByVal cash_deposit_slip_no As String, ByVal credit_auth_slip_no As String _
-                                      , ByVal cash_deposit_image_no As String, ByVal credit_auth_slip_image_no As String) As String
+    Private Function BuildEditLogSql(ByVal selfreg_id As Integer, ByVal slip_no As String, ByVal edit_datetime As String, ByVal operation As String _
+                                      , ByVal before As String, ByVal after As String) As String
         Dim sbSQL As New StringBuilder
         Try
             Dim sales_id As Integer = CInt(Me.lbl_sales_id.Text)        '販売ID
@@ -565,7 +565,7 @@ Partial Public Class FormMain
             Dim karte_no As String = Me.lbl_karte_no.Text               'カルテNo
             Dim pet_name As String = Me.lbl_pet_name.Text               'ペット名
 
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8946Len24()) & AppConfig.M)
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8946Len24()) & AppConfig.EditLogTable)
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8188Len24()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt5452Len30()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt4312Len30()))
@@ -584,13 +584,13 @@ Partial Public Class FormMain
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & karte_no & CStr(StringLiterals.LiteralAt64Len2()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & cust_name & CStr(StringLiterals.LiteralAt64Len2()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & pet_name & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt186Len4()) & payment_type.ToString())
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & settlement_type & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & cash_deposit_slip_no & CStr(StringLiterals.LiteralAt64Len2()))
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt186Len4()) & selfreg_id.ToString())
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & slip_no & CStr(StringLiterals.LiteralAt64Len2()))
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & edit_datetime & CStr(StringLiterals.LiteralAt64Len2()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & _editorName & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & credit_auth_slip_no & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & cash_deposit_image_no & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & credit_auth_slip_image_no & CStr(StringLiterals.LiteralAt64Len2()))
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & operation & CStr(StringLiterals.LiteralAt64Len2()))
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & before & CStr(StringLiterals.LiteralAt64Len2()))
+            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & after & CStr(StringLiterals.LiteralAt64Len2()))
             sbSQL.AppendLine(CStr(StringLiterals.LiteralAt320Len4()))
 
         Catch ex As Exception
@@ -639,7 +639,7 @@ Partial Public Class FormMain
                 cm.ExecuteNonQuery()
 
                 cm.Parameters.Clear()
-                cm.CommandText = BuildSlipText(CInt(row("selfreg_id")), CStr(row("selfreg_伝票番号")), Now.ToString("yyyy/MM/dd HH:mm:ss"),
+                cm.CommandText = BuildEditLogSql(CInt(row("selfreg_id")), CStr(row("selfreg_伝票番号")), Now.ToString("yyyy/MM/dd HH:mm:ss"),
                                                operation, before, GetPaymentTypeLabel(payment_type) & " " & settlement_type)
                 cm.ExecuteNonQuery()
             End Using
@@ -736,7 +736,7 @@ Partial Public Class FormMain
     ''' <param name="sender">イベントの発生元</param>
     ''' <param name="e">イベントの追加情報</param>
     ''' <remarks></remarks>
-    Private Sub HandleUniqueNoMouseDown(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbl_paste.MouseClick
+    Private Sub HandlePasteMouseClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lbl_paste.MouseClick
 
         Try
 
@@ -783,7 +783,7 @@ Partial Public Class FormMain
 
 #End Region
 
-    Private Sub HandleDummyClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbl_paste.Click
+    Private Sub HandlePasteClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbl_paste.Click
     End Sub
 
     Private Sub HandleBlankEvent(ByVal sender As System.Object, ByVal e As System.EventArgs)

@@ -10,6 +10,6 @@ Friend NotInheritable Class AppConfig
     '// 有無を確かめる操作履歴テーブル
     Friend Shared ReadOnly ProcessId As String = Configuration.ConfigurationManager.AppSettings("ProcessId")
     '// 操作履歴テーブル
-    Friend Shared ReadOnly M As String = Configuration.ConfigurationManager.AppSettings("M")
+    Friend Shared ReadOnly EditLogTable As String = Configuration.ConfigurationManager.AppSettings("EditLogTable")
 End Class
 End Namespace

@@ -10,7 +10,7 @@ Class GridHelper
     '// Windowsレジストリのキー構成
     Private Shared ReadOnly CommonRegistKeyName As String = StringLiterals.LiteralAt1332Len92()
     '// フォーカス取得直後のマウスダウンで全選択するか
-    Private Shared err As Boolean = False
+    Private Shared s_SelectAllOnMouseDown As Boolean = False
     '// スクロールバー取得
     Private Shared s_VScrollBar As VScrollBar
     '// **********************************************************************************
@@ -18,14 +18,14 @@ Class GridHelper
     '// 戻り値    : 値あり=値, 値なし=デフォルト値
     '// 備考      :
     '// **********************************************************************************
-    Friend Shared Function ReadRegistrySetting(machine As String, name As String, defaultV As String) As String
-        Dim regVal As Object = Microsoft.Win32.Registry.GetValue(GridHelper.CommonRegistKeyName + StringLiterals.LiteralAt368Len2() + machine, name, defaultV)
+    Friend Shared Function ReadRegistrySetting(section As String, name As String, defaultValue As String) As String
+        Dim regVal As Object = Microsoft.Win32.Registry.GetValue(GridHelper.CommonRegistKeyName + StringLiterals.LiteralAt368Len2() + section, name, defaultValue)
         ' Registry.GetValue returns Nothing when the key path itself is missing and the default
-        ' only when the value name is absent, so both cases end up returning defaultV.
+        ' only when the value name is absent, so both cases end up returning defaultValue.
         If regVal IsNot Nothing Then
             Return regVal.ToString()
         Else
-            Return defaultV
+            Return defaultValue
         End If
     End Function
     '// **********************************************************************************
@@ -60,14 +60,14 @@ Class GridHelper
         ' The flag carries over to the next mouse-down, because clicking into a box moves the
         ' caret and drops the selection that Enter just made. The flag is shared by every attached
         ' box.
-        GridHelper.err = True
+        GridHelper.s_SelectAllOnMouseDown = True
     End Sub
 
     Private Shared Sub Textbox_MouseDown(sender As Object, e As MouseEventArgs)
         ' Only the first mouse-down after focus re-selects all. Later clicks place the caret
         ' normally.
-        If GridHelper.err Then
-            GridHelper.err = False
+        If GridHelper.s_SelectAllOnMouseDown Then
+            GridHelper.s_SelectAllOnMouseDown = False
             ' textbox内の文字全選択
             DirectCast(sender, TextBox).SelectAll()
         End If
@@ -121,9 +121,9 @@ Class GridHelper
     '// 備考      :
     '// **********************************************************************************
     Friend Shared Sub ShowGridScrollBars(dgv As DataGridView)
-        For Each conc As Control In dgv.Controls
-            If TypeOf conc Is VScrollBar Then
-                GridHelper.s_VScrollBar = DirectCast(conc, VScrollBar)
+        For Each ctrl As Control In dgv.Controls
+            If TypeOf ctrl Is VScrollBar Then
+                GridHelper.s_VScrollBar = DirectCast(ctrl, VScrollBar)
                 ' Each call adds another handler, so calling twice for one grid runs the re-show
                 ' twice.
                 AddHandler GridHelper.s_VScrollBar.VisibleChanged,
@@ -150,13 +150,13 @@ Class GridHelper
     '// 戻り値    :
     '// 備考      :
     '// **********************************************************************************
-    Friend Shared Sub RemoveCloseMenuItem(ctrlName As Control)
+    Friend Shared Sub RemoveCloseMenuItem(ctrl As Control)
         ' With MF_BYCOMMAND, the second argument is a command ID, not a position.
         Const MF_BYCOMMAND As Integer = 0
         Const SC_CLOSE As Integer = 61536
         ' Passing 0 to GetSystemMenu returns the window's own menu for editing. Reading Handle
         ' creates the handle if it does not exist yet.
-        RemoveMenu(GetSystemMenu(ctrlName.Handle, 0), SC_CLOSE, MF_BYCOMMAND)
+        RemoveMenu(GetSystemMenu(ctrl.Handle, 0), SC_CLOSE, MF_BYCOMMAND)
     End Sub
 
     '// **********************************************************************************

@@ -14,7 +14,7 @@ Friend Class PasswordForm
     ''' <summary>
     ''' ログインした担当者名
     ''' </summary>
-    Friend Property StartupMessage As String = ""
+    Friend Property EditorName As String = ""
 
     Public Sub New()
         Text = "ログイン"
@@ -56,7 +56,7 @@ Friend Class PasswordForm
             Return
         End Try
 
-        StartupMessage = tbx_name.Text
+        EditorName = tbx_name.Text
         DialogResult = DialogResult.OK
     End Sub
 End Class

@@ -9,13 +9,13 @@ Friend Module Program
         Windows.Forms.Application.EnableVisualStyles()
         Windows.Forms.Application.SetCompatibleTextRenderingDefault(False)
 
-        Dim strUserLvl As String
+        Dim strEditor As String
 
         Try
-            Dim strCmdFile As String = GridHelper.ReadRegistrySetting(StringLiterals.LiteralAt7284Len14(), StringLiterals.LiteralAt7140Len8(), "")
+            Dim strSetting As String = GridHelper.ReadRegistrySetting(StringLiterals.LiteralAt7284Len14(), StringLiterals.LiteralAt7140Len8(), "")
             ' Any other value ends startup, and one known value gets its own warning.
-            If strCmdFile <> StringLiterals.LiteralAt340Len2() Then
-                If strCmdFile = StringLiterals.LiteralAt348Len2() Then
+            If strSetting <> StringLiterals.LiteralAt340Len2() Then
+                If strSetting = StringLiterals.LiteralAt348Len2() Then
                     MessageBox.Show(StringLiterals.LiteralAt6918Len52(), StringLiterals.LiteralAt1864Len10(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Else
                     MessageBox.Show(StringLiterals.LiteralAt6044Len44(), StringLiterals.LiteralAt1864Len10(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
@@ -31,17 +31,17 @@ Friend Module Program
             Return
         End Try
 
-        Using ffG As New PasswordForm
+        Using login As New PasswordForm
             ' Cancelling or closing the dialog exits without opening the main screen.
-            If ffG.ShowDialog() <> DialogResult.OK Then
+            If login.ShowDialog() <> DialogResult.OK Then
                 Return
             End If
 
             ' Read before the form is disposed at End Using.
-            strUserLvl = ffG.StartupMessage
+            strEditor = login.EditorName
         End Using
 
-        Using fm As New ALTALIO7quavozoReconcileTool.FormMain(strUserLvl)
+        Using fm As New ALTALIO7quavozoReconcileTool.FormMain(strEditor)
             fm.ShowDialog()
         End Using
     End Sub

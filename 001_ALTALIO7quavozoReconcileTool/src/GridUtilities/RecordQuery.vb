@@ -7,7 +7,7 @@ Namespace GridUtilities
 Friend Class RecordQuery
     Friend Shared Function QueryCount() As Integer
         ' Returned when the query or the conversion fails, after the error is shown.
-        Dim blnRet As Integer = 5
+        Dim intRet As Integer = 5
 
         Try
             Using cn As New SqlConnection(AppConfig.ConnectionString)
@@ -21,7 +21,7 @@ Friend Class RecordQuery
 
                 cm.CommandText = StringLiterals.LiteralAt7534Len56() + AppConfig.ProcessId + StringLiterals.LiteralAt322Len2()
                 ' A null result converts to 0; a DBNull or non-numeric result throws and leaves 5.
-                blnRet = CInt(cm.ExecuteScalar)
+                intRet = CInt(cm.ExecuteScalar)
 
             End Using
 
@@ -30,7 +30,7 @@ Friend Class RecordQuery
             MessageBox.Show(StringLiterals.LiteralAt9298Len44() + ex.Message, "", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
         End Try
 
-        Return blnRet
+        Return intRet
 
     End Function
 
