@@ -8,13 +8,13 @@ Namespace ALTALIO7quavozoReconcileTool
 Partial Public Class FormMain
     Inherits System.Windows.Forms.Form
 
-    Private ReadOnly _captionText As String = CStr(StringLiterals.LiteralAt7524Len10())
+    Private ReadOnly _captionText As String = StringLiterals.LiteralAt7524Len10()
 
-    Private ReadOnly _errorTitle As String = CStr(StringLiterals.LiteralAt7418Len6())
+    Private ReadOnly _errorTitle As String = StringLiterals.LiteralAt7418Len6()
 
-    Private ReadOnly _warningTitle As String = CStr(StringLiterals.LiteralAt7418Len6())
+    Private ReadOnly _warningTitle As String = StringLiterals.LiteralAt7418Len6()
 
-    Private ReadOnly _infoTitle As String = CStr(StringLiterals.LiteralAt7418Len4())
+    Private ReadOnly _infoTitle As String = StringLiterals.LiteralAt7418Len4()
 
     ''' <summary>
     ''' 精算データテーブル
@@ -46,7 +46,7 @@ Partial Public Class FormMain
     ''' </summary>
     Private ReadOnly Property MSG_BTN_ADD() As String
         Get
-            Return CStr(StringLiterals.LiteralAt8562Len52())
+            Return StringLiterals.LiteralAt8562Len52()
         End Get
     End Property
 
@@ -55,7 +55,7 @@ Partial Public Class FormMain
     ''' </summary>
     Private ReadOnly Property MSG_BTN_EDIT() As String
         Get
-            Return CStr(StringLiterals.LiteralAt8026Len52())
+            Return StringLiterals.LiteralAt8026Len52()
         End Get
     End Property
 
@@ -85,19 +85,19 @@ Partial Public Class FormMain
     Private Sub HandleLoad(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
         Try
-            Dim setting As String = GridHelper.ReadRegistrySetting(CStr(StringLiterals.LiteralAt7284Len14()), CStr(StringLiterals.LiteralAt7140Len8()), "")
-            If setting <> CStr(StringLiterals.LiteralAt340Len2()) Then
-                If setting = CStr(StringLiterals.LiteralAt348Len2()) Then
-                    MessageBox.Show(CStr(StringLiterals.LiteralAt6918Len52()), CStr(StringLiterals.LiteralAt1864Len10()), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            Dim setting As String = GridHelper.ReadRegistrySetting(StringLiterals.LiteralAt7284Len14(), StringLiterals.LiteralAt7140Len8(), "")
+            If setting <> StringLiterals.LiteralAt340Len2() Then
+                If setting = StringLiterals.LiteralAt348Len2() Then
+                    MessageBox.Show(StringLiterals.LiteralAt6918Len52(), StringLiterals.LiteralAt1864Len10(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 Else
-                    MessageBox.Show(CStr(StringLiterals.LiteralAt6044Len44()), CStr(StringLiterals.LiteralAt1864Len10()), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    MessageBox.Show(StringLiterals.LiteralAt6044Len44(), StringLiterals.LiteralAt1864Len10(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 End If
                 Me.Close()
                 Return
             End If
 
         Catch ex As Exception
-            MessageBox.Show(CStr(StringLiterals.LiteralAt4434Len62()) & ex.Message, CStr(StringLiterals.LiteralAt1864Len10()), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+            MessageBox.Show(StringLiterals.LiteralAt4434Len62() & ex.Message, StringLiterals.LiteralAt1864Len10(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             Me.Close()
             Return
         End Try
@@ -142,22 +142,22 @@ Partial Public Class FormMain
             Dim sbSQL As New StringBuilder
 
             'SQLの作成
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7622Len26()) & AppConfig.EditLogTable)
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt20Len4()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7298Len120()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt1130Len50()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt5452Len72()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt4312Len72()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt4012Len72()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt3342Len70()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt2128Len54()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt1620Len74()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt748Len88()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt9858Len92()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8614Len88()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7710Len92()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt6698Len92()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt320Len4()))
+            sbSQL.AppendLine(StringLiterals.LiteralAt7622Len26() & AppConfig.EditLogTable)
+            sbSQL.AppendLine(StringLiterals.LiteralAt20Len4())
+            sbSQL.AppendLine(StringLiterals.LiteralAt7298Len120())
+            sbSQL.AppendLine(StringLiterals.LiteralAt1130Len50())
+            sbSQL.AppendLine(StringLiterals.LiteralAt5452Len72())
+            sbSQL.AppendLine(StringLiterals.LiteralAt4312Len72())
+            sbSQL.AppendLine(StringLiterals.LiteralAt4012Len72())
+            sbSQL.AppendLine(StringLiterals.LiteralAt3342Len70())
+            sbSQL.AppendLine(StringLiterals.LiteralAt2128Len54())
+            sbSQL.AppendLine(StringLiterals.LiteralAt1620Len74())
+            sbSQL.AppendLine(StringLiterals.LiteralAt748Len88())
+            sbSQL.AppendLine(StringLiterals.LiteralAt9858Len92())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8614Len88())
+            sbSQL.AppendLine(StringLiterals.LiteralAt7710Len92())
+            sbSQL.AppendLine(StringLiterals.LiteralAt6698Len92())
+            sbSQL.AppendLine(StringLiterals.LiteralAt320Len4())
 
             'SQLの設定
             oSqlCommand.CommandText = sbSQL.ToString()
@@ -193,7 +193,7 @@ Partial Public Class FormMain
     ''' <remarks></remarks>
     Private Sub ConfirmClose(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_close.Click
 
-        If MessageBox.Show(CStr(StringLiterals.LiteralAt5744Len60()), CStr(StringLiterals.LiteralAt1180Len4()), MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
+        If MessageBox.Show(StringLiterals.LiteralAt5744Len60(), StringLiterals.LiteralAt1180Len4(), MessageBoxButtons.YesNo, MessageBoxIcon.Information, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
             '終了（はい）を選択した場合、画面を閉じる
             Me.Close()
         End If
@@ -565,33 +565,33 @@ Partial Public Class FormMain
             Dim karte_no As String = Me.lbl_karte_no.Text               'カルテNo
             Dim pet_name As String = Me.lbl_pet_name.Text               'ペット名
 
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8946Len24()) & AppConfig.EditLogTable)
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8188Len24()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt5452Len30()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt4312Len30()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt186Len28()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt3342Len28()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt2128Len28()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt1620Len32()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt748Len46()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt5524Len50()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt4808Len46()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt7710Len48()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt3964Len48()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt2768Len20()))
+            sbSQL.AppendLine(StringLiterals.LiteralAt8946Len24() & AppConfig.EditLogTable)
+            sbSQL.AppendLine(StringLiterals.LiteralAt8188Len24())
+            sbSQL.AppendLine(StringLiterals.LiteralAt5452Len30())
+            sbSQL.AppendLine(StringLiterals.LiteralAt4312Len30())
+            sbSQL.AppendLine(StringLiterals.LiteralAt186Len28())
+            sbSQL.AppendLine(StringLiterals.LiteralAt3342Len28())
+            sbSQL.AppendLine(StringLiterals.LiteralAt2128Len28())
+            sbSQL.AppendLine(StringLiterals.LiteralAt1620Len32())
+            sbSQL.AppendLine(StringLiterals.LiteralAt748Len46())
+            sbSQL.AppendLine(StringLiterals.LiteralAt5524Len50())
+            sbSQL.AppendLine(StringLiterals.LiteralAt4808Len46())
+            sbSQL.AppendLine(StringLiterals.LiteralAt7710Len48())
+            sbSQL.AppendLine(StringLiterals.LiteralAt3964Len48())
+            sbSQL.AppendLine(StringLiterals.LiteralAt2768Len20())
             sbSQL.AppendLine(sales_id.ToString())
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & sales_date & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & karte_no & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & cust_name & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & pet_name & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt186Len4()) & selfreg_id.ToString())
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & slip_no & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & edit_datetime & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & _editorName & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & operation & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & before & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt8992Len6()) & after & CStr(StringLiterals.LiteralAt64Len2()))
-            sbSQL.AppendLine(CStr(StringLiterals.LiteralAt320Len4()))
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & sales_date & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & karte_no & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & cust_name & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & pet_name & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt186Len4() & selfreg_id.ToString())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & slip_no & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & edit_datetime & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & _editorName & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & operation & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & before & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt8992Len6() & after & StringLiterals.LiteralAt64Len2())
+            sbSQL.AppendLine(StringLiterals.LiteralAt320Len4())
 
         Catch ex As Exception
             Throw ex
@@ -667,13 +667,13 @@ Partial Public Class FormMain
         Try
             Select Case payment_type
                 Case 1  '支払種別
-                    payment_type_string = CStr(StringLiterals.LiteralAt3568Len4())
+                    payment_type_string = StringLiterals.LiteralAt3568Len4()
                 Case 2
-                    payment_type_string = CStr(StringLiterals.LiteralAt3438Len10())
+                    payment_type_string = StringLiterals.LiteralAt3438Len10()
                 Case 3
-                    payment_type_string = CStr(StringLiterals.LiteralAt3416Len10())
+                    payment_type_string = StringLiterals.LiteralAt3416Len10()
                 Case 4
-                    payment_type_string = CStr(StringLiterals.LiteralAt4216Len8())
+                    payment_type_string = StringLiterals.LiteralAt4216Len8()
             End Select
         Catch ex As Exception
         End Try
@@ -753,27 +753,27 @@ Partial Public Class FormMain
                     Dim data As String = Clipboard.GetText()
 
                     '文字列の形式を確認する
-                    If Regex.IsMatch(data, CStr(StringLiterals.LiteralAt2854Len18())) Then
+                    If Regex.IsMatch(data, StringLiterals.LiteralAt2854Len18()) Then
 
                         'テキストボックスにデータを張り付ける
                         tbx_unique_no.Text = data
 
                     Else
 
-                        MessageBox.Show(CStr(StringLiterals.LiteralAt2620Len52()), CStr(StringLiterals.LiteralAt2764Len4()), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                        MessageBox.Show(StringLiterals.LiteralAt2620Len52(), StringLiterals.LiteralAt2764Len4(), MessageBoxButtons.OK, MessageBoxIcon.Information)
                     End If
 
                 Else
                     'テキストデータではない場合
 
-                    MessageBox.Show(CStr(StringLiterals.LiteralAt2620Len52()), CStr(StringLiterals.LiteralAt2764Len4()), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                    MessageBox.Show(StringLiterals.LiteralAt2620Len52(), StringLiterals.LiteralAt2764Len4(), MessageBoxButtons.OK, MessageBoxIcon.Information)
                 End If
 
             Else
 
                 '何もデータがない場合
 
-                MessageBox.Show(CStr(StringLiterals.LiteralAt1818Len46()), CStr(StringLiterals.LiteralAt2764Len4()), MessageBoxButtons.OK, MessageBoxIcon.Information)
+                MessageBox.Show(StringLiterals.LiteralAt1818Len46(), StringLiterals.LiteralAt2764Len4(), MessageBoxButtons.OK, MessageBoxIcon.Information)
             End If
 
         Catch ex As Exception
