@@ -42,31 +42,31 @@ Partial Public Class Crypto
         Dim key As Byte() = System.Text.Encoding.UTF8.GetBytes(m_strPrivateKey)
         Dim iv As Byte() = System.Text.Encoding.UTF8.GetBytes(m_strInitialVector)
 
-        Dim rcsp As New System.Security.Cryptography.DESCryptoServiceProvider()
+        Dim des As New System.Security.Cryptography.DESCryptoServiceProvider()
         '暗号化するためのオブジェクトを作成
         Dim encryptor As System.Security.Cryptography.ICryptoTransform =
-            rcsp.CreateEncryptor(key, iv)
+            des.CreateEncryptor(key, iv)
 
         '文字列をバイト型配列に変換する
         Dim byteText As Byte() = System.Text.Encoding.UTF8.GetBytes(inputText)
 
         '暗号化後にデータを書き込むためのストリーム
-        Dim outputMenb As New System.IO.MemoryStream()
+        Dim outputStream As New System.IO.MemoryStream()
 
         '暗号化するためのオブジェクトを作成
         Dim encryptStream As New System.Security.Cryptography.CryptoStream(
-            outputMenb, encryptor, System.Security.Cryptography.CryptoStreamMode.Write)
+            outputStream, encryptor, System.Security.Cryptography.CryptoStreamMode.Write)
         '出力元のデータを書き込み、暗号化する
         encryptStream.Write(byteText, 0, byteText.Length)
         encryptStream.FlushFinalBlock()
 
         '暗号化後に書き込まれた値をバイト型配列として取得する
-        Dim outputText As Byte() = outputMenb.ToArray()
+        Dim outputText As Byte() = outputStream.ToArray()
 
         '使用したオブジェクトをすべて破棄する
         encryptStream.Close()
-        outputMenb.Close()
-        rcsp.Clear()
+        outputStream.Close()
+        des.Clear()
 
         '後でファイルに書き込む可能性があるのでBase64で文字列に変換する
         Return System.Convert.ToBase64String(outputText)
@@ -85,38 +85,38 @@ Partial Public Class Crypto
         Dim key As Byte() = System.Text.Encoding.UTF8.GetBytes(m_strPrivateKey)
         Dim iv As Byte() = System.Text.Encoding.UTF8.GetBytes(m_strInitialVector)
 
-        Dim rcsp As System.Security.Cryptography.DESCryptoServiceProvider =
+        Dim des As System.Security.Cryptography.DESCryptoServiceProvider =
             New System.Security.Cryptography.DESCryptoServiceProvider()
 
         '復号化するためのオブジェクトを作成
         Dim decryptor As System.Security.Cryptography.ICryptoTransform =
-            rcsp.CreateDecryptor(key, iv)
+            des.CreateDecryptor(key, iv)
 
         '暗号化された文字列をバイト型配列に戻す
         Dim byteText As Byte() =
             System.Convert.FromBase64String(inputText)
 
         '復号したデータを書き込むためのストリーム
-        Dim outputMenb As New System.IO.MemoryStream()
+        Dim outputStream As New System.IO.MemoryStream()
 
         '復号化するためのオブジェクトを作成
-        Dim encryptStream As System.Security.Cryptography.CryptoStream =
-            New System.Security.Cryptography.CryptoStream(outputMenb, decryptor,
+        Dim decryptStream As System.Security.Cryptography.CryptoStream =
+            New System.Security.Cryptography.CryptoStream(outputStream, decryptor,
             System.Security.Cryptography.CryptoStreamMode.Write)
         '出力元のデータを書き込み、復号化する
-        encryptStream.Write(byteText, 0, byteText.Length)
-        encryptStream.FlushFinalBlock()
+        decryptStream.Write(byteText, 0, byteText.Length)
+        decryptStream.FlushFinalBlock()
 
         '復号後に書き込まれた値をバイト型配列として取得する
-        Dim outputText As Byte() = outputMenb.ToArray()
+        Dim outputText As Byte() = outputStream.ToArray()
 
         '文字列に変換する
         Dim returnText As String = System.Text.Encoding.UTF8.GetString(outputText)
 
         '使用したオブジェクトをすべて破棄する
-        encryptStream.Close()
-        outputMenb.Close()
-        rcsp.Clear()
+        decryptStream.Close()
+        outputStream.Close()
+        des.Clear()
 
         Return returnText
     End Function

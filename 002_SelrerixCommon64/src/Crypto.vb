@@ -25,13 +25,13 @@ Partial Public Class Crypto
     ''' <summary>
     ''' ファイル暗号化処理
     ''' </summary>
-    ''' <param name="str1">暗号化するファイルのパス</param>
-    ''' <param name="str2">暗号化されたファイルのパス</param>
-    ''' <param name="str3">暗号化するときに使うパスワード</param>
+    ''' <param name="path_src">暗号化するファイルのパス</param>
+    ''' <param name="path_dest">暗号化されたファイルのパス</param>
+    ''' <param name="password">暗号化するときに使うパスワード</param>
     ''' <returns>
     ''' ファイルを暗号化するDLL_True / False 
     ''' </returns>
-    Private Shared Function _EncryptFile(ByVal str1 As String, ByVal str2 As String, ByVal str3 As String) As Boolean
+    Private Shared Function _EncryptFile(ByVal path_src As String, ByVal path_dest As String, ByVal password As String) As Boolean
         'DLLの配置されているディレクトリにある一時ファイル名を取得する
         Dim tmpFileName As String = System.IO.Path.GetDirectoryName( _
             System.Reflection.Assembly.GetExecutingAssembly().Location) & _
@@ -48,7 +48,7 @@ Partial Public Class Crypto
             '共有キーと初期化ベクタを作成
             Dim key As Byte() = Nothing
             Dim iv As Byte() = Nothing
-            GenerateKeyFromPW(str3, rijndael.KeySize, key, _
+            GenerateKeyFromPW(password, rijndael.KeySize, key, _
                 rijndael.BlockSize, iv)
             '共有キーと初期化ベクタを設定
             rijndael.Key = key
@@ -65,7 +65,7 @@ Partial Public Class Crypto
                 System.Security.Cryptography.CryptoStreamMode.Write)
 
             '入力ファイルを開く
-            fileIn = New System.IO.FileStream(str1, _
+            fileIn = New System.IO.FileStream(path_src, _
                 System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
             '入力ファイルからの読み込みとストリームへの書き込みを行う
@@ -96,7 +96,7 @@ Partial Public Class Crypto
             Return False
         End Try
 
-        If Not CreateHeaderByteMoveFile_Rev0005(tmpFileName, str2) Then
+        If Not CreateHeaderByteMoveFile_Rev0005(tmpFileName, path_dest) Then
             '一時ファイルが存在する時は、削除しておく
             If System.IO.File.Exists(tmpFileName) Then
                 System.IO.File.Delete(tmpFileName)
@@ -104,8 +104,8 @@ Partial Public Class Crypto
             Return False
         End If
         '暗号化されたファイルができてから元ファイル削除
-        If System.IO.File.Exists(str1) Then
-            System.IO.File.Delete(str1)
+        If System.IO.File.Exists(path_src) Then
+            System.IO.File.Delete(path_src)
         End If
         '_encryptFile(DLL)完了
         Return True
@@ -129,12 +129,12 @@ Partial Public Class Crypto
     ''' <summary>
     ''' 文字列を暗号の文字列に変換する
     ''' </summary>
-    ''' <param name="str1">暗号化する文字列</param>
-    ''' <param name="str2">暗号化に使用するパスワード</param>
+    ''' <param name="str_src">暗号化する文字列</param>
+    ''' <param name="password">暗号化に使用するパスワード</param>
     ''' <returns>
     ''' 暗号化された文字列
     ''' </returns>
-    Private Shared Function _EncryptString(ByVal str1 As String, ByVal str2 As String) As String
+    Private Shared Function _EncryptString(ByVal str_src As String, ByVal password As String) As String
 
         'RijndaelManagedオブジェクトを作成
         Dim rijndael As System.Security.Cryptography.RijndaelManaged = _
@@ -144,7 +144,7 @@ Partial Public Class Crypto
         '共有キーと初期化ベクタを作成
         Dim key As Byte() = Nothing
         Dim iv As Byte() = Nothing
-        GenerateKeyFromPW(str2, rijndael.KeySize, key, _
+        GenerateKeyFromPW(password, rijndael.KeySize, key, _
             rijndael.BlockSize, iv)
 
         '共有キーと初期化ベクタを設定
@@ -152,7 +152,7 @@ Partial Public Class Crypto
         rijndael.IV = iv
 
         '文字列をバイト型配列に変換する
-        Dim strBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(str1)
+        Dim strBytes As Byte() = System.Text.Encoding.UTF8.GetBytes(str_src)
 
         '暗号化する
         Dim encryptor As System.Security.Cryptography.ICryptoTransform = _
@@ -187,23 +187,23 @@ Partial Public Class Crypto
     End Function
 
 
-    Private Shared Sub GenerateKeyFromPW(ByVal str1 As String, ByVal num1 As Integer, ByRef ptr1 As Byte(), ByVal num2 As Integer, ByRef ptr2 As Byte())
+    Private Shared Sub GenerateKeyFromPW(ByVal password As String, ByVal keySize As Integer, ByRef key As Byte(), ByVal blockSize As Integer, ByRef iv As Byte())
         Dim b As Byte() = System.Text.Encoding.UTF8.GetBytes("pks_ALTALIO7")
-        Dim db As System.Security.Cryptography.Rfc2898DeriveBytes = New System.Security.Cryptography.Rfc2898DeriveBytes(str1, b)
+        Dim db As System.Security.Cryptography.Rfc2898DeriveBytes = New System.Security.Cryptography.Rfc2898DeriveBytes(password, b)
         db.IterationCount = 1000
-        ptr1 = db.GetBytes(num1 \ 8)
-        ptr2 = db.GetBytes(num2 \ 8)
+        key = db.GetBytes(keySize \ 8)
+        iv = db.GetBytes(blockSize \ 8)
     End Sub
 
     ''' <summary>
     ''' ヘッダ部をファイルの末尾に移動してセット
     ''' </summary>
-    ''' <param name="str1">元ファイルのパス</param>
-    ''' <param name="str2">変換するファイルのパス</param>
+    ''' <param name="path_src">元ファイルのパス</param>
+    ''' <param name="path_dest">変換するファイルのパス</param>
     ''' <returns>
     ''' ヘッダ部を移動セットするDLL_True / False 
     ''' </returns>
-    Private Shared Function CreateHeaderByteMoveFile(ByVal str1 As String, ByVal str2 As String) As Boolean
+    Private Shared Function CreateHeaderByteMoveFile(ByVal path_src As String, ByVal path_dest As String) As Boolean
 
         Dim HeaderByte() As Byte = New Byte(122) {}     '変換したいヘッダー部分の配列
         Dim NextByte() As Byte                          '変換したいボディ部分の配列
@@ -212,12 +212,12 @@ Partial Public Class Crypto
 
         '暗号化されたファイルを読み込む
         'Using FileStream オブジェクト
-        Using fileIn As New System.IO.FileStream(str1, _
+        Using fileIn As New System.IO.FileStream(path_src, _
             System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
             'ボディ部分のファイルサイズを取得する
             Try
-                NextByteSize = CInt(fileIn.Length) - 123
+                NextByteSize = CInt(fileIn.Length) - HeaderByte.Length
                 NextByte = New Byte(NextByteSize - 1) {}
             Catch ex As Exception
                 MsgBox("バックアップデータ作成中にエラーが発生しました(データ作成B-1-1) (" & NextByteSize & " Byte)" + vbCrLf + vbCrLf + _
@@ -249,14 +249,14 @@ Partial Public Class Crypto
 
         '元のファイルを削除する
         Try
-            System.IO.File.Delete(str1)
+            System.IO.File.Delete(path_src)
         Catch ex As Exception
         End Try
 
         '変換後のファイルを作成する
         'Using FileStream オブジェクト
         Try
-            Using SetFileIn As New System.IO.FileStream(str2, _
+            Using SetFileIn As New System.IO.FileStream(path_dest, _
                 System.IO.FileMode.Create, System.IO.FileAccess.Write)
                 'ボディ部分を先にセットしてから
                 SetFileIn.Write(NextByte, 0, NextByte.Length)
@@ -278,26 +278,26 @@ Partial Public Class Crypto
     ''' <summary>
     ''' ヘッダ部をファイルの末尾に移動してセット(50MB単位で処理)
     ''' </summary>
-    ''' <param name="str1">元ファイルのパス</param>
-    ''' <param name="str2">変換するファイルのパス</param>
+    ''' <param name="path_src">元ファイルのパス</param>
+    ''' <param name="path_dest">変換するファイルのパス</param>
     ''' <returns>
     ''' ヘッダ部を移動セットするDLL_True / False 
     ''' </returns>
-    Private Shared Function CreateHeaderByteMoveFile_Rev0005(ByVal str1 As String, ByVal str2 As String) As Boolean
+    Private Shared Function CreateHeaderByteMoveFile_Rev0005(ByVal path_src As String, ByVal path_dest As String) As Boolean
 
         Dim HeaderByte() As Byte = New Byte(122) {}     '変換したいヘッダー部分の配列
 
         Dim NextByteSize As Long = 0
         Dim NextByteSizeInt As Integer = 0
 
-        Dim FileInfo As New System.IO.FileInfo(str1)
+        Dim FileInfo As New System.IO.FileInfo(path_src)
 
         '容量を取得
         NextByteSize = FileInfo.Length
 
         '透明性のことを考えて 50MB で分ける(Rev0005)
         '50MBの塊に分ける処理を追加(2015/03/06)
-        NextByteSizeInt = CInt(52428800)
+        NextByteSizeInt = 52428800
         If NextByteSize > NextByteSizeInt Then
             '透明性の処理
 
@@ -307,11 +307,11 @@ Partial Public Class Crypto
                     Case = 0
 
                         'ボディ部分の配列を用意する
-                        Dim NextByteBody() As Byte = New Byte(NextByteSizeInt - 123 - 1) {}
+                        Dim NextByteBody() As Byte = New Byte(NextByteSizeInt - HeaderByte.Length - 1) {}
                         '暗号化されたファイルを読み込む
                         'Using FileStream オブジェクト
                         Try
-                            Using fileIn As New System.IO.FileStream(str1, _
+                            Using fileIn As New System.IO.FileStream(path_src, _
                                 System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                                 'ヘッダー部分を読み込む
@@ -343,7 +343,7 @@ Partial Public Class Crypto
                         '変換後のファイルを作成する
                         'Using FileStream オブジェクト
                         Try
-                            Using SetFileIn As New System.IO.FileStream(str2, _
+                            Using SetFileIn As New System.IO.FileStream(path_dest, _
                                 System.IO.FileMode.Create, System.IO.FileAccess.Write)
                                 'ボディ部分を先にセット
                                 SetFileIn.Write(NextByteBody, 0, NextByteBody.Length)
@@ -374,7 +374,7 @@ Partial Public Class Crypto
                         '暗号化されたファイルを読み込む
                         'Using FileStream オブジェクト
                         Try
-                            Using fileIn As New System.IO.FileStream(str1, _
+                            Using fileIn As New System.IO.FileStream(path_src, _
                                 System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                                 fileIn.Seek(CLng(NextByteSizeInt) * i, System.IO.SeekOrigin.Begin)
@@ -390,7 +390,7 @@ Partial Public Class Crypto
                         '変換後のファイルに追記する
                         'Using FileStream オブジェクト
                         Try
-                            Using SetFileIn As New System.IO.FileStream(str2, _
+                            Using SetFileIn As New System.IO.FileStream(path_dest, _
                                 System.IO.FileMode.Append, System.IO.FileAccess.Write)
                                 SetFileIn.Write(NextByteBody, 0, NextByteBody.Length)
                             End Using
@@ -411,7 +411,7 @@ Partial Public Class Crypto
             '変換後のファイルの末尾にヘッダー部分をセット
             'Using FileStream オブジェクト
             Try
-                Using SetFileIn As New System.IO.FileStream(str2, _
+                Using SetFileIn As New System.IO.FileStream(path_dest, _
                     System.IO.FileMode.Append, System.IO.FileAccess.Write)
                     SetFileIn.Write(HeaderByte, 0, HeaderByte.Length)
                 End Using
@@ -424,7 +424,7 @@ Partial Public Class Crypto
 
             '元のファイルを削除する
             Try
-                System.IO.File.Delete(str1)
+                System.IO.File.Delete(path_src)
             Catch ex As Exception
             End Try
 
@@ -434,12 +434,12 @@ Partial Public Class Crypto
             Dim NextByteBody() As Byte = Nothing
             '暗号化されたファイルを読み込む
             'Using FileStream オブジェクト
-            Using fileIn As New System.IO.FileStream(str1, _
+            Using fileIn As New System.IO.FileStream(path_src, _
                 System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                 'ボディ部分のファイルサイズを取得する
                 Try
-                    NextByteSizeInt = CInt(fileIn.Length) - 123
+                    NextByteSizeInt = CInt(fileIn.Length) - HeaderByte.Length
                     NextByteBody = New Byte(NextByteSizeInt - 1) {}
                 Catch ex As Exception
                     MsgBox("バックアップデータ作成中にエラーが発生しました(データ作成B-1-1) (" & NextByteSizeInt & " Byte)" + vbCrLf + vbCrLf + _
@@ -471,14 +471,14 @@ Partial Public Class Crypto
 
             '元のファイルを削除する
             Try
-                System.IO.File.Delete(str1)
+                System.IO.File.Delete(path_src)
             Catch ex As Exception
             End Try
 
             '変換後のファイルを作成する
             'Using FileStream オブジェクト
             Try
-                Using SetFileIn As New System.IO.FileStream(str2, _
+                Using SetFileIn As New System.IO.FileStream(path_dest, _
                     System.IO.FileMode.Create, System.IO.FileAccess.Write)
                     'ボディ部分を先にセットしてから、後にヘッダー部分をセット
                     SetFileIn.Write(NextByteBody, 0, NextByteBody.Length)
@@ -515,12 +515,12 @@ Partial Public Class Crypto
     ''' <summary>
     ''' ファイルの内容を復号化する
     ''' </summary>
-    ''' <param name="str1">暗号化されたファイルのパス</param>
-    ''' <param name="str2">復号されたファイルのパス</param>
+    ''' <param name="path_src">暗号化されたファイルのパス</param>
+    ''' <param name="path_dest">復号されたファイルのパス</param>
     ''' <returns>
     ''' ファイルの内容を復号化するDLL_True / False 
     ''' </returns>
-    Private Shared Function _DecryptFile(ByVal str1 As String, ByVal str2 As String, ByVal str3 As String) As Boolean
+    Private Shared Function _DecryptFile(ByVal path_src As String, ByVal path_dest As String, ByVal password As String) As Boolean
         Dim JudgBool As Boolean = False
 
         'DLLの配置されているディレクトリにある一時ファイル名を取得する
@@ -529,7 +529,7 @@ Partial Public Class Crypto
             "\" & System.IO.Path.GetRandomFileName() & ".tmp"
 
         '一時ファイル作成
-        If Not CreateFooterByteMoveFile_Rev0005(str1, tmpFileName) Then
+        If Not CreateFooterByteMoveFile_Rev0005(path_src, tmpFileName) Then
             '途中まで書いた一時ファイルを削除
             If System.IO.File.Exists(tmpFileName) Then
                 System.IO.File.Delete(tmpFileName)
@@ -551,7 +551,7 @@ Partial Public Class Crypto
             '共有キーと初期化ベクタを作成
             Dim key As Byte() = Nothing
             Dim iv As Byte() = Nothing
-            GenerateKeyFromPW(str3, rijndael.KeySize, key, _
+            GenerateKeyFromPW(password, rijndael.KeySize, key, _
                 rijndael.BlockSize, iv)
 
             '共有キーと初期化ベクタを設定
@@ -566,7 +566,7 @@ Partial Public Class Crypto
                 System.Security.Cryptography.CryptoStreamMode.Read)
 
             '出力ファイルを開く
-            Using fileOut As New System.IO.FileStream(str2, _
+            Using fileOut As New System.IO.FileStream(path_dest, _
                     System.IO.FileMode.Create, System.IO.FileAccess.Write)
                 '復号化されたデータを書き込む
                 '復号化に失敗すると例外CryptographicExceptionが発生
@@ -619,8 +619,8 @@ Partial Public Class Crypto
 
         If Not JudgBool Then
             'ファイル削除
-            If System.IO.File.Exists(str2) Then
-                System.IO.File.Delete(str2)
+            If System.IO.File.Exists(path_dest) Then
+                System.IO.File.Delete(path_dest)
             End If
             Return JudgBool
         End If
@@ -647,17 +647,17 @@ Partial Public Class Crypto
     ''' <summary>
     ''' 暗号化された文字列を復号化する
     ''' </summary>
-    ''' <param name="str1">暗号化された文字列</param>
-    ''' <param name="str2">暗号化に使用したパスワード</param>
+    ''' <param name="str_src">暗号化された文字列</param>
+    ''' <param name="password">暗号化に使用したパスワード</param>
     ''' <returns>
     ''' 復号化された文字列
     ''' </returns>
-    Private Shared Function _DecryptString(ByVal str1 As String, ByVal str2 As String) As String
+    Private Shared Function _DecryptString(ByVal str_src As String, ByVal password As String) As String
 
         Dim encBytes As Byte()
         Try
             'Base64エンコードされた文字列をバイト型配列に戻す
-            encBytes = System.Convert.FromBase64String(str1)
+            encBytes = System.Convert.FromBase64String(str_src)
         Catch ex As Exception
             Return Nothing
         End Try
@@ -691,7 +691,7 @@ Partial Public Class Crypto
         '共有キーと初期化ベクタを作成
         Dim key As Byte() = Nothing
         Dim iv As Byte() = Nothing
-        GenerateKeyFromPW(str2, rijndael.KeySize, key, _
+        GenerateKeyFromPW(password, rijndael.KeySize, key, _
             rijndael.BlockSize, iv)
 
         '共有キーと初期化ベクタを設定
@@ -720,12 +720,12 @@ Partial Public Class Crypto
     ''' <summary>
     ''' 末尾のヘッダ部を元のファイル用に先頭へ移動
     ''' </summary>
-    ''' <param name="str1">元ファイルのパス</param>
-    ''' <param name="str2">変換するファイルのパス</param>
+    ''' <param name="path_src">元ファイルのパス</param>
+    ''' <param name="path_dest">変換するファイルのパス</param>
     ''' <returns>
     ''' ヘッダ部を移動セットするDLL_True / False 
     ''' </returns>
-    Private Shared Function CreateFooterByteMoveFile(ByVal str1 As String, ByVal str2 As String) As Boolean
+    Private Shared Function CreateFooterByteMoveFile(ByVal path_src As String, ByVal path_dest As String) As Boolean
 
         Dim HeaderByte() As Byte = New Byte(122) {}     '変換したいヘッダー部分の配列
         Dim NextByte() As Byte                          '変換したいボディ部分の配列
@@ -734,12 +734,12 @@ Partial Public Class Crypto
 
         '暗号化されたファイルを読み込む
         'Using FileStream オブジェクト
-        Using fileIn As New System.IO.FileStream(str1, _
+        Using fileIn As New System.IO.FileStream(path_src, _
             System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
             'ボディ部分のファイルサイズを取得する
             Try
-                NextByteSize = CInt(fileIn.Length) - 123
+                NextByteSize = CInt(fileIn.Length) - HeaderByte.Length
                 NextByte = New Byte(NextByteSize - 1) {}
             Catch ex As Exception
                 MsgBox("復元データ作成中にエラーが発生しました(データ作成A-1-1) (" & NextByteSize & " Byte)" + vbCrLf + vbCrLf + _
@@ -772,7 +772,7 @@ Partial Public Class Crypto
 
         'ボディの前にヘッダー部分をセットして移動する
         Try
-            Using SetFileIn As New System.IO.FileStream(str2, _
+            Using SetFileIn As New System.IO.FileStream(path_dest, _
                     System.IO.FileMode.Create, System.IO.FileAccess.Write)
                 SetFileIn.Write(HeaderByte, 0, HeaderByte.Length)
                 SetFileIn.Write(NextByte, 0, NextByte.Length)
@@ -801,16 +801,16 @@ Partial Public Class Crypto
     ''' <summary>
     ''' 末尾のヘッダ部を元のファイル用に先頭へ移動(50MB単位で処理)
     ''' </summary>
-    ''' <param name="str1">元ファイルのパス</param>
-    ''' <param name="str2">変換するファイルのパス</param>
+    ''' <param name="path_src">元ファイルのパス</param>
+    ''' <param name="path_dest">変換するファイルのパス</param>
     ''' <returns>
     ''' ヘッダ部を移動セットするDLL_True / False 
     ''' </returns>
-    Private Shared Function CreateFooterByteMoveFile_Rev0005(ByVal str1 As String, ByVal str2 As String) As Boolean
+    Private Shared Function CreateFooterByteMoveFile_Rev0005(ByVal path_src As String, ByVal path_dest As String) As Boolean
 
         Dim HeaderByte() As Byte = New Byte(122) {}     '変換したいヘッダー部分の配列
 
-        Dim FileInfo As New System.IO.FileInfo(str1)
+        Dim FileInfo As New System.IO.FileInfo(path_src)
         Dim NextByteSize As Long = FileInfo.Length
         Dim NextByteSizeInt As Integer = 0
 
@@ -819,7 +819,7 @@ Partial Public Class Crypto
 
         'ヘッダーをコピー
         Try
-            Using fileIn As New System.IO.FileStream(str1, _
+            Using fileIn As New System.IO.FileStream(path_src, _
                 System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                 fileIn.Seek((NextByteSize - HeaderByte.Length), System.IO.SeekOrigin.Begin)
@@ -835,7 +835,7 @@ Partial Public Class Crypto
 
         'ボディの前にヘッダー部分をセットする
         Try
-            Using SetFileIn As New System.IO.FileStream(str2, _
+            Using SetFileIn As New System.IO.FileStream(path_dest, _
                     System.IO.FileMode.Create, System.IO.FileAccess.Write)
                 SetFileIn.Write(HeaderByte, 0, HeaderByte.Length)
             End Using
@@ -850,7 +850,7 @@ Partial Public Class Crypto
         NextByteSize = NextByteSize - HeaderByte.Length
 
         '透明性のことを考え 50MBの塊に分ける処理を追加(2015/03/06)
-        NextByteSizeInt = CInt(52428800)
+        NextByteSizeInt = 52428800
         If NextByteSize > NextByteSizeInt Then
             '透明性の処理
             Dim cntInt As Integer = CInt(NextByteSize \ NextByteSizeInt) + 1
@@ -867,7 +867,7 @@ Partial Public Class Crypto
                 '暗号化されたファイルを読み込む
                 'Using FileStream オブジェクト
                 Try
-                    Using fileIn As New System.IO.FileStream(str1, _
+                    Using fileIn As New System.IO.FileStream(path_src, _
                         System.IO.FileMode.Open, System.IO.FileAccess.Read)
 
                         fileIn.Seek(CLng(NextByteSizeInt) * i, System.IO.SeekOrigin.Begin)
@@ -883,7 +883,7 @@ Partial Public Class Crypto
                 '変換後のファイルに追記する
                 'Using FileStream オブジェクト
                 Try
-                    Using SetFileIn As New System.IO.FileStream(str2, _
+                    Using SetFileIn As New System.IO.FileStream(path_dest, _
                         System.IO.FileMode.Append, System.IO.FileAccess.Write)
                         SetFileIn.Write(NextByteBody, 0, NextByteBody.Length)
                     End Using
@@ -902,7 +902,7 @@ Partial Public Class Crypto
 
             'ボディ部分を読み込む
             Try
-                Using fileIn As New System.IO.FileStream(str1, _
+                Using fileIn As New System.IO.FileStream(path_src, _
                     System.IO.FileMode.Open, System.IO.FileAccess.Read)
                     fileIn.Read(NextByte, 0, NextByte.Length)
                 End Using
@@ -916,7 +916,7 @@ Partial Public Class Crypto
 
             'ヘッダー部分の後にボディ部分をセットする
             Try
-                Using SetFileIn As New System.IO.FileStream(str2, _
+                Using SetFileIn As New System.IO.FileStream(path_dest, _
                             System.IO.FileMode.Append, System.IO.FileAccess.Write)
                     SetFileIn.Write(NextByte, 0, NextByte.Length)
 
