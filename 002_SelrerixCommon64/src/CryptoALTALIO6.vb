@@ -1,5 +1,4 @@
 Imports VB6 = Microsoft.VisualBasic
-Imports System.Data.OleDb
 
 Public Class CryptoALTALIO6
 
@@ -30,12 +29,10 @@ Public Class CryptoALTALIO6
         '자리수 맞추기
         Randomize()
         intPos = CInt(Int(9 * Rnd() + 1))
-        strTemp = ""
         strTemp = intPos & VB6.Mid(strAsc, intPos + 1) & strAsc.Substring(0, intPos)
         strTemp01 = strTemp
         Randomize()
         intPos = CInt(Int(9 * Rnd() + 1))
-        strTemp = ""
         strTemp = intPos & VB6.Mid(strTemp01, intPos + 1) & strTemp01.Substring(0, intPos)
 
         intSum = 0
@@ -139,12 +136,10 @@ Public Class CryptoALTALIO6
         If sumTotal <> sumLoop Then Return ""
 
         strAsc = VB6Strings.Right(strAsc, 14)
-        intPos = 0
         intPos = CInt(strAsc.Substring(0, 1))
         strAsc = VB6Strings.Right(strAsc, 13)
         strSum = VB6Strings.Right(strAsc, intPos) & strAsc.Substring(0, 13 - intPos)
 
-        intPos = 0
         intPos = CInt(strSum.Substring(0, 1))
         strAsc = VB6Strings.Right(strSum, 12)
         strSum = VB6Strings.Right(strAsc, intPos) & VB6Strings.Left(strAsc, 12 - intPos)

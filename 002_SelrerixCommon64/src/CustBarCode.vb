@@ -126,12 +126,11 @@ Public Class CustBarCode
                 Next
 
                 '顧客コード描画
-                DrawCheckDight(g, post_list, addr_list, pos_x)
+                DrawCheckDigit(g, post_list, addr_list, pos_x)
 
-                ' DrawCheckDight takes pos_x ByRef and has already moved it past the check digit,
+                ' DrawCheckDigit takes pos_x ByRef and has already moved it past the check digit,
                 ' so the stop code lands in the last block.
                 DrawCodeStop(g, pos_x)
-                g.Dispose()
             End Using
         Catch ex As Exception
             ' If drawing fails, the method returns Nothing instead of a partly drawn image.
@@ -429,7 +428,7 @@ Public Class CustBarCode
     ''' pos_x is ByRef here, unlike the DrawCode routines, so the caller's position moves past the
     ''' check digit.
     ''' </summary>
-    Private Shared Sub DrawCheckDight(g As Graphics, post_list As List(Of String), addr_list As List(Of String), ByRef pos_x As Integer)
+    Private Shared Sub DrawCheckDigit(g As Graphics, post_list As List(Of String), addr_list As List(Of String), ByRef pos_x As Integer)
         Dim chk_str = GetCheckDigitCode(GetCheckDigit(post_list, addr_list))
         DrawBarCode(g, chk_str, pos_x)
         pos_x += BLOCK_SIZE
@@ -478,7 +477,7 @@ Public Class CustBarCode
         Dim str_list = New List(Of String)
         str_list.AddRange(post_list)
 
-        'CheckDights用のADDRバーコードリストを作成
+        'CheckDigit用のADDRバーコードリストを作成
         For Each s As String In addr_list
             Select Case s
                 Case "A"
@@ -619,7 +618,7 @@ Public Class CustBarCode
             Case "0"
                 DrawCode0(g, pos_x)
             Case "-"
-                DrawCodeHyphone(g, pos_x)
+                DrawCodeHyphen(g, pos_x)
             Case "CC1"
                 DrawCodeCC1(g, pos_x)
             Case "CC2"
@@ -823,7 +822,7 @@ Public Class CustBarCode
         DrawTimingBar(g, pos_x)
     End Sub
 
-    Private Shared Sub DrawCodeHyphone(g As Graphics, pos_x As Integer)
+    Private Shared Sub DrawCodeHyphen(g As Graphics, pos_x As Integer)
         DrawTimingBar(g, pos_x)
         pos_x += UNIT_SIZE * 2
         DrawLongBar(g, pos_x)
