@@ -50,16 +50,14 @@ Public Class FormHistory
 
             '一部の列にパディングと中央寄せを設定
             '売上年月日
-            DataGridView1.Columns(2).HeaderCell.Style.Padding = New Padding(10, 0, 0, 0)
-            ' Columns 2, 3 and 10 are picked by index, so these lines depend on the designer's
-            ' column order.
-            DataGridView1.Columns(2).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+            sales_売上年月日.HeaderCell.Style.Padding = New Padding(10, 0, 0, 0)
+            sales_売上年月日.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
             'カルテ番号
-            DataGridView1.Columns(3).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
-            DataGridView1.Columns(3).HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
+            sales_カルテ番号.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+            sales_カルテ番号.HeaderCell.Style.Alignment = DataGridViewContentAlignment.MiddleCenter
             '操作
-            DataGridView1.Columns(10).HeaderCell.Style.Padding = New Padding(10, 0, 0, 0)
-            DataGridView1.Columns(10).DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
+            selfreg_edit_log_操作.HeaderCell.Style.Padding = New Padding(10, 0, 0, 0)
+            selfreg_edit_log_操作.DefaultCellStyle.Alignment = DataGridViewContentAlignment.MiddleCenter
         Catch ex As Exception
         End Try
     End Sub

@@ -4,8 +4,8 @@ Imports System.Threading
 Namespace GridUtilities
 Class GridHelper
     '// Windowsシステム制御
-    Private Declare Function GetSystemMenu Lib "USER32.DLL" Alias "GetSystemMenu" (ByVal p0 As IntPtr, ByVal p1 As Int32) As IntPtr
-    Private Declare Function RemoveMenu Lib "USER32.DLL" Alias "RemoveMenu" (ByVal p0 As IntPtr, ByVal p1 As Integer, ByVal p2 As Integer) As Integer
+    Private Declare Function GetSystemMenu Lib "USER32.DLL" Alias "GetSystemMenu" (ByVal hWnd As IntPtr, ByVal bRevert As Int32) As IntPtr
+    Private Declare Function RemoveMenu Lib "USER32.DLL" Alias "RemoveMenu" (ByVal hMenu As IntPtr, ByVal uPosition As Integer, ByVal uFlags As Integer) As Integer
 
     '// Windowsレジストリのキー構成
     Private Shared ReadOnly CommonRegistKeyName As String = StringLiterals.LiteralAt1332Len92()
@@ -36,8 +36,8 @@ Class GridHelper
     Friend Shared Sub FilterNumericKeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs)
         ' 数字とバックスペース以外、およびEnterが押されたらKey入力を無効化
         If AscW(e.KeyChar) < AscW("0"c) OrElse AscW(e.KeyChar) > AscW("9"c) Then
-            ' Code 8 is Backspace, which is kept so digits can still be deleted.
-            If AscW(e.KeyChar) <> 8 Then
+            ' Backspace is kept so digits can still be deleted.
+            If AscW(e.KeyChar) <> System.Windows.Forms.Keys.Back Then
                 e.Handled = True
             End If
         End If
